@@ -4,7 +4,7 @@ using CementTools.Modules.InputModule;
 using UnityEngine;
 using System;
 using GB.Game.Gameplay;
-public class tester : CementMod
+public partial class tester : CementMod
 {
     public Femur.Actor actor;
     private void AssignCallback()
@@ -30,5 +30,12 @@ public class tester : CementMod
     public void Update()
     {
         AssignCallback();
+
+        // FindObjectsOfType rescans the scene every frame, so newly spawned actors also laugh.
+        foreach (Actor actor in UnityEngine.Object.FindObjectsOfType<Actor>())
+        {
+            
+            actor.Laugh();
+        }
     }
 }
