@@ -34,7 +34,7 @@ Public Class clsParams
     ''' Only the EDOKA connection string is set; Journale and EntryPoint_IL stay Nothing.
     ''' </summary>
     Public Sub get_params()
-        Connectionstring_EDOKA = "data source=dbserver.example;initial catalog=edoka_dms;integrated security=SSPI;persist security info=false;workstation id=;packet size=4096;user id=sa;password=<PASSWORD>"
+        Connectionstring_EDOKA = My.Settings.Connectionstring_EDOKA
     End Sub
 End Class
 End Namespace
