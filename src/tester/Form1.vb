@@ -18,7 +18,7 @@ Public Class Form1
 
 	Public Shared Function GetAssemblyPath(path As String) As String
 		Dim source = System.Reflection.Assembly.GetExecutingAssembly().CodeBase
-		source = source.Substring(8, source.Length - 8)
+		source = New Uri(source).LocalPath.Replace("\"c, "/"c)
 
 		Dim slt = source.Split("/"c)
 		Dim rlt = ""

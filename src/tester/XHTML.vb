@@ -46,7 +46,7 @@ Public Class xHTML
             ' When there are matches, the first one becomes the base element, so HTML, Attr and
             ' Selector on the collection act on that match. With no matches, the parent is used
             ' instead.
-            MyBase.New(CType(IIf(xElementArrayList.Count > 0, xElementArrayList(0), ParentxElem), xElement))
+            MyBase.New(CType(If(xElementArrayList.Count > 0, xElementArrayList(0), ParentxElem), xElement))
             ' The given list is kept as it is and not copied.
             List = xElementArrayList
         End Sub
@@ -443,7 +443,7 @@ Public Class xHTML
             Dim iMax As Integer = InStr(Mid(Html2, iMin), sMax) + sMax.Length - 1
             Dim sOuter As String = ""
             Do
-                If iMax = 0 Then sOuter = Mid(html, iMin) : Exit Do
+                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin) : Exit Do
                 sOuter = Mid(html, iMin)
                 sOuter = Left(sOuter, iMax)
                 ' Balance check: count the opening tags of this name (self-closing ones included)
@@ -497,7 +497,7 @@ Show:
             Dim iMax As Integer = InStr(Mid(Html2, iMin), sMax) + sMax.Length - 1
             Dim sOuter As String = ""
             Do
-                If iMax = 0 Then sOuter = Mid(html, iMin) : Exit Do
+                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin) : Exit Do
                 sOuter = Mid(html, iMin)
                 sOuter = Left(sOuter, iMax)
                 Dim CMin As Integer = (New Regex("<(" & TN & ")[^>]*>")).Matches(sOuter).Count
@@ -566,7 +566,7 @@ Show:
             If iMin = 0 Then Exit Do
             Dim iMax As Integer = InStr(Mid(html2, iMin), sMax) + sMax.Length - 1
             Do
-                If iMax = 0 Then resultString = Mid(html, iMin) : Exit Do
+                If iMax = sMax.Length - 1 Then resultString = Mid(html, iMin) : Exit Do
                 resultString = Mid(html, iMin)
                 resultString = Left(resultString, iMax)
                 Dim CMin As Integer = (New Regex("<(" & TagName & ")[^>]*>")).Matches(resultString).Count
