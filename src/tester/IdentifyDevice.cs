@@ -105,5 +105,20 @@ namespace Tester
                 }
             }
         }
+
+        /// <summary>
+        /// Sends the start address high byte first and returns the response type (2 is a NACK).
+        /// </summary>
+        public unsafe int setDMXaddress(List<Dispositivo> myListOfDevices, int indexDevices, int address)
+        {
+            byte[] PayLoad = new byte[150];
+            byte[] ResponseData = new byte[150];
+            fixed (byte* destDevIDptr = myListOfDevices[indexDevices].getDevID())
+            {
+                PayLoad[0] = (byte)(address / 256);
+                PayLoad[1] = (byte)(address % 256);
+                return myRDMfunctions.setStartAddress(destDevIDptr, ResponseData, PayLoad);
+            }
+        }
     }
 }

@@ -1,0 +1,192 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using DMX_;
+using Tester;
+using Xunit;
+
+// The runs share one bus (the enttec stand-in in the process), so they go one after another.
+public class FixtureRunTests
+{
+    // P1 + P2: discovery, repeater mode, flashing of the first fixture, addressing, re-discovery and
+    // the sequence check, as the window's Start runs them.
+    [Fact]
+    public void FullRunFlashesTheFirstFixtureAndFindsTheAddressesInSequence()
+    {
+        string trace = Path.GetTempFileName();
+        Environment.SetEnvironmentVariable("ENTTEC_TRACE", trace);
+        Form1 form = new Form1();
+        form.checkBoxFlashing.Checked = true;
+        form.textBoxPath.Text = Hex.Write(Hex.Firmware);
+        try
+        {
+            using (AnswerYes())
+                Assert.Equal("Procedure Executed Correctly",
+                    new PaseoPixelTester(new ThreadManagement(), form, 1).start(1));
+        }
+        finally
+        {
+            Environment.SetEnvironmentVariable("ENTTEC_TRACE", null);
+        }
+        string[] lines = File.ReadAllLines(trace);
+        // The controller got 39, so its fixtures took 41, 43, ... 51 while it identified.
+        Assert.Equal(new[] { 41, 43, 45, 47, 49, 51 },
+            lines.Where(l => l.Contains(" address ")).Select(l => int.Parse(l.Split(' ')[2])));
+        string[] flashing = lines.Where(l => !l.Contains(" address ")).ToArray();
+        Assert.Equal(new[] {
+            "455300010001 bootloader on",
+            "455300010001 page 0000 64 bytes sum 8656",
+            "455300010001 page 0040 64 bytes sum 13384",
+            "455300010001 page 0080 64 bytes sum 15588",
+            "455300010001 eeprom 0000 8 bytes sum 612",
+            "455300010001 eeprom 0008 4 bytes sum 10",
+            "455300010001 bootloader off" }, flashing);
+    }
+
+    // P1 discovery, and the fields Informations takes from DEVICE_INFO.
+    [Fact]
+    public void DiscoveryFindsControllerAndFixturesWithTheirDeviceInfo()
+    {
+        ThreadManagement thread = new ThreadManagement();
+        PaseoPixelTester tester = new PaseoPixelTester(thread, new Form1(), 1);
+        Assert.Equal(7, tester.discoveryPaseo());
+
+        List<Dispositivo> devices = new List<Dispositivo>();
+        new Informations().get(devices, 7, "");
+        thread.closeComunication();
+        Assert.Equal(new[] { 15, 17, 17, 17, 17, 17, 17 }, devices.Select(d => d.getDeviceModelID()));
+        Assert.Equal(new[] { true, false, false, false, false, false, false }, devices.Select(d => d.isController()));
+        Assert.Equal("455300010003", devices[3].getDeviceID());
+        Assert.Equal("0100", devices[3].getRdmProtocolVersion());
+        Assert.Equal(2, devices[3].getFootPrint());
+        Assert.Equal(1, devices[3].getDMXstartAddress());
+    }
+
+    // Fixtures left at address 1 (never addressed) fail the sequence check.
+    [Fact]
+    public void AddressCheckFailsWhenTheFixturesAreNotInSequence()
+    {
+        PaseoPixelTester tester = new PaseoPixelTester(new ThreadManagement(), new Form1(), 1);
+        tester.discoveryPaseo();
+        Assert.Equal("Wrong Addressing ", tester.checkIfAddressingIsCorrect());
+    }
+
+    [Fact]
+    public void StopEndsTheRun()
+    {
+        PaseoPixelTester tester = new PaseoPixelTester(new ThreadManagement(), new Form1(), 1);
+        tester.setStopThread(true);
+        Assert.Equal("", tester.start(1));
+        Assert.Equal(0, tester.discoveryPaseo());
+        Assert.Equal("Thread Stopped", tester.checkIfAddressingIsCorrect());
+    }
+
+    // Presses Yes on the "Are all the Lamps On?" box the run shows on this thread.
+    static IDisposable AnswerYes()
+    {
+        CancellationTokenSource stop = new CancellationTokenSource();
+        new Thread(() =>
+        {
+            while (!stop.IsCancellationRequested)
+            {
+                Thread.Sleep(500);
+                try
+                {
+                    foreach (Form box in Application.OpenForms.Cast<Form>().ToArray())
+                    {
+                        Button yes = box.Controls.OfType<Button>().FirstOrDefault(b => b.Text == "Yes");
+                        if (yes != null && box.IsHandleCreated)
+                            box.BeginInvoke(new Action(yes.PerformClick));
+                    }
+                }
+                catch (InvalidOperationException)
+                {
+                    // The box opened or closed while the forms were read: look again.
+                }
+            }
+        }) { IsBackground = true }.Start();
+        return stop;
+    }
+}
+
+public class FixtureRuleTests
+{
+    [Fact]
+    public void HexFileFillsSixtyFourBytePagesAndKeepsEepromRecordsApart()
+    {
+        ManageHexFile file = new ManageHexFile(new PaseoPixelTester(null, null, 1));
+        List<IntelHexPage> pages = file.ReadFileHex(Hex.Write(Hex.Firmware));
+
+        Assert.Equal(new[] { 0x00, 0x40, 0x80 }, pages.Select(p => p.GetOffset()[2] * 256 + p.GetOffset()[3]));
+        Assert.All(pages, p => Assert.Equal(64, p.GetData().Length));
+        Assert.Equal(Enumerable.Range(0, 32).Select(i => (byte)i), pages[0].GetData().Take(32));
+        Assert.All(pages[0].GetData().Skip(32), b => Assert.Equal(0xFF, b));
+        Assert.Equal(new byte[] { 0xA0, 0xA7, 0xFF }, new[] { pages[2].GetData()[0], pages[2].GetData()[7], pages[2].GetData()[8] });
+
+        // Records after the type-04 record are EEPROM data, trimmed to their own length.
+        IntelHexPage[] eeprom = file.GetFileHex().Where(l => l.GetExtendedOffeset()[1] == 1).ToArray();
+        Assert.Equal(new[] { 8, 4 }, eeprom.Select(l => l.GetData().Length));
+        Assert.Equal(new byte[] { 1, 2, 3, 4 }, eeprom[1].GetData());
+    }
+
+    [Fact]
+    public void HexLineWithAWrongChecksumIsRejected()
+    {
+        string[] bad = (string[])Hex.Firmware.Clone();
+        bad[1] = bad[1].Substring(0, bad[1].Length - 2) + "69";
+        ManageHexFile file = new ManageHexFile(new PaseoPixelTester(null, null, 1));
+        ArgumentException error = Assert.Throws<ArgumentException>(() => file.ReadFileHex(Hex.Write(bad)));
+        Assert.StartsWith("Dati non corretti", error.Message);
+    }
+
+    [Fact]
+    public void OrderDevicesSortsByStartAddressKeepingEqualOnesInOrder()
+    {
+        List<Dispositivo> devices = new[] { 43, 39, 41, 41 }.Select(a =>
+        {
+            Dispositivo d = new Dispositivo();
+            d.setDMXstartAddress(a);
+            return d;
+        }).ToList();
+        Dispositivo first41 = devices[2];
+        PaseoPixelTester.orderDevices(devices);
+        Assert.Equal(new[] { 39, 41, 41, 43 }, devices.Select(d => d.getDMXstartAddress()));
+        Assert.Same(first41, devices[1]);
+    }
+
+    [Fact]
+    public void ModelTableMarksControllers()
+    {
+        Assert.Equal(new[] { false, true, true, true, false, false },
+            new[] { 13, 14, 15, 16, 17, 99 }.Select(m =>
+            {
+                Dispositivo d = new Dispositivo();
+                d.setDeviceModelID(m);
+                return d.isController();
+            }));
+    }
+}
+
+static class Hex
+{
+    // Three flash pages (0x0000, 0x0040, 0x0080), then EEPROM records under a type-04 record.
+    public static readonly string[] Firmware = {
+        ":10000000000102030405060708090A0B0C0D0E0F78",
+        ":10001000101112131415161718191A1B1C1D1E1F68",
+        ":10004000404142434445464748494A4B4C4D4E4F38",
+        ":08008000A0A1A2A3A4A5A6A75C",
+        ":020000040001F9",
+        ":08000000112233445566778894",
+        ":0400080001020304EA",
+        ":00000001FF" };
+
+    public static string Write(string[] lines)
+    {
+        string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".hex");
+        File.WriteAllText(path, string.Join("\r\n", lines) + "\r\n");
+        return path;
+    }
+}
