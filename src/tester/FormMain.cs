@@ -1132,7 +1132,7 @@ namespace tester
             for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
             {
                 // ソート前の位置取得
-                dic[(string)listView_qusItem.Items[index1].SubItems[2].ToString()] = index1;
+                dic[listView_qusItem.Items[index1].SubItems[2].Text] = index1;
 
             }
 
@@ -1157,7 +1157,7 @@ namespace tester
             {
                 // ソート後の同じIDの位置取得
                 int index2 = 0;
-                if (false == dic.TryGetValue((string)listView_qusItem.Items[index1].SubItems[2].ToString(), out index2))
+                if (false == dic.TryGetValue(listView_qusItem.Items[index1].SubItems[2].Text, out index2))
                 {
                     MessageBox.Show("ソートで予期せぬ異常が発生。データが不完全になっています。ツールを一旦終了させてください。");
                 }
@@ -1174,6 +1174,8 @@ namespace tester
             // entry i in the list refer to the same question.
             qusItemList.Clear();
             qusCon.getQuestionInformation(ref qusItemList);
+            for (int index1 = 0; index1 < qusItemList.Count; index1++)
+                qusItemList[index1].result = listView_qusItem.Items[index1].Text;
 
             // 解除防止
             listView_qusItem.ListViewItemSorter = null;

@@ -278,7 +278,7 @@ namespace tester
 			}
 			
 			// answer check
-			foreach (answerBox ansBox in ansBoxList)
+			foreach (answerBox ansBox in ansBoxList.GetRange(id, 1))
 			{
 				int count = 0;
 				foreach (string regex in ansBox.regexList)
