@@ -14,6 +14,7 @@ namespace Tester
         bool closeThread;
         uint tickThread;
         uint commThread;
+        ThreadStart tickStart, commsStart;
         bool threadActive;
         uint lpThreadID;
         readonly uint lpThreadId;
@@ -154,8 +155,8 @@ namespace Tester
             if (!threadActive)
             {
                 closeThread = false;
-                tickThread = myRDMfunctions.createThread(new ThreadStart(tickFun), lpThreadID); // RDM Tick
-                commThread = myRDMfunctions.createThread(new ThreadStart(commsFunc), lpThreadID);
+                tickThread = myRDMfunctions.createThread(tickStart = new ThreadStart(tickFun), lpThreadID); // RDM Tick
+                commThread = myRDMfunctions.createThread(commsStart = new ThreadStart(commsFunc), lpThreadID);
                 threadActive = true;
             }
         }
