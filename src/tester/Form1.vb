@@ -2,6 +2,8 @@ Imports System.IO
 Namespace Tester
 Public Class Form1
 	Public UrlList As New List(Of String)
+	' The run.bat that Start Server started; Kill Server ends only it and what it started.
+	Private Server As Process
 
 	Public Sub UrlList_Save()
 		Dim text As New System.Text.StringBuilder
@@ -113,15 +115,33 @@ Public Class Form1
 		p.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
 		p.StartInfo.FileName = "run.bat"
 		p.Start()
+		Server = p
 		lb1.Text = "Online"
 	End Sub
 
+	''' <summary>
+	''' True for the run.bat that Start Server started and for the processes it started (node);
+	''' their parent id comes from /proc under Mono on Linux and from WMI on Windows.
+	''' </summary>
+	Private Function StartedHere(pr As Process) As Boolean
+		If Server Is Nothing Then Return False
+		If pr.Id = Server.Id Then Return True
+		Dim parent As Integer
+		If Environment.OSVersion.Platform = PlatformID.Unix Then
+			Dim stat = File.ReadAllText("/proc/" & pr.Id & "/stat")
+			parent = CInt(stat.Substring(stat.LastIndexOf(")") + 2).Split(" "c)(1))
+		Else
+			parent = CInt(New System.Management.ManagementObject("win32_process.handle='" & pr.Id & "'").GetPropertyValue("ParentProcessId"))
+		End If
+		Return parent = Server.Id
+	End Function
+
 	Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 		For Each pr As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
-			If pr.ProcessName = "node" Then
+			If pr.ProcessName = "node" AndAlso StartedHere(pr) Then
 				pr.Kill()
 			End If
-			If pr.ProcessName = "cmd" Then
+			If pr.ProcessName = "cmd" AndAlso StartedHere(pr) Then
 				pr.Kill()
 			End If
 		Next

@@ -152,6 +152,39 @@ Public Class WindowTests
         End Try
     End Sub
 
+    ' The node of this build's server.js, started by Start Server through run.bat.
+    Private Shared Function ServerNodes() As Process()
+        Return Process.GetProcessesByName("node").Where(
+            Function(p) File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(Path.Combine(ExeDir, "server.js"))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub KillServerEndsOnlyTheServerItStarted()
+        Environment.SetEnvironmentVariable("PATH", ExeDir & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Dim other = Process.Start(New ProcessStartInfo("node", "-e ""setTimeout(() => 0, 60000)""") With {.UseShellExecute = False})
+        Try
+            Using f = Shown()
+                CType(Ctl(f, "Button3"), Button).PerformClick()
+                For i = 1 To 50 ' its ports may be taken by another server on the machine, and then it ends
+                    If ServerNodes().Length > 0 Then Exit For
+                    Thread.Sleep(100)
+                Next
+                CType(Ctl(f, "Button2"), Button).PerformClick()
+                For i = 1 To 50
+                    If ServerNodes().Length = 0 Then Exit For
+                    Thread.Sleep(100)
+                Next
+                Assert.Empty(ServerNodes())
+                Assert.False(other.WaitForExit(500))
+            End Using
+        Finally
+            If Not other.HasExited Then other.Kill()
+            For Each p In ServerNodes()
+                p.Kill()
+            Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Button4QuotesEachClipboardLine()
         Using f = Shown()
