@@ -242,9 +242,8 @@ Public Class xHTML
         End Property
         Public ReadOnly Property text As String
             Get
-                ' Tags are removed and the result is trimmed; entities were already decoded by the
-                ' constructor.
-                If _text = "" Then _text = xHTML.SplitHTML(HTML).Trim
+                ' Tags are removed, then entities are decoded and the result is trimmed.
+                If _text = "" Then _text = HttpUtility.HtmlDecode(xHTML.SplitHTML(HTML)).Trim
                 Return _text
             End Get
         End Property
@@ -268,9 +267,8 @@ Public Class xHTML
             ' Nothing compares equal to "" in Visual Basic, so it also gives an empty element.
             If htmlText <> "" Then
                 _IsEmpty = False
-                ' Entities are decoded first and URL escapes second, then whitespace is collapsed.
-                ' UrlDecode also turns '+' into a space, so text containing '+' changes.
-                _HTML = xHTML.TrimHTML(HttpUtility.UrlDecode(HttpUtility.HtmlDecode(htmlText)))
+                ' Only whitespace is collapsed; entities stay until text or Attr reads them out.
+                _HTML = xHTML.TrimHTML(htmlText)
             Else
                 _IsEmpty = True
             End If
@@ -314,15 +312,15 @@ Public Class xHTML
             ' Only the opening tag is searched, and its '>' is dropped, so attributes of child
             ' tags are never read here.
             If tagHtml.IndexOf(">") > -1 Then tagHtml = Left(tagHtml, tagHtml.IndexOf(">"))
-            ' The name is matched case-sensitively at its first occurrence anywhere in the opening
-            ' tag. The value must follow as name="value", with a double quote right after the '='.
-            If tagHtml.IndexOf(ID) > -1 Then
-                ' Mid is 1-based and IndexOf is 0-based, so +3 covers that shift plus the '=' and
-                ' the opening quote. For `<a href="x"` and "href", IndexOf is 3, so Mid starts at
-                ' 3+4+3 = 10, which is the x.
-                tagHtml = Mid(tagHtml, tagHtml.IndexOf(ID) + ID.Length + 3)
+            ' The name is matched case-sensitively as a whole word, after a space. The value must
+            ' follow as name="value", with a double quote right after the '='.
+            If tagHtml.IndexOf(" " & ID & "=""") > -1 Then
+                ' Mid is 1-based and IndexOf is 0-based, so +4 covers that shift plus the space, the
+                ' '=' and the opening quote. For `<a href="x"` and "href", IndexOf is 2, so Mid starts
+                ' at 2+4+4 = 10, which is the x.
+                tagHtml = Mid(tagHtml, tagHtml.IndexOf(" " & ID & "=""") + ID.Length + 4)
                 tagHtml = Left(tagHtml, tagHtml.IndexOf(""""))
-                Return tagHtml
+                Return HttpUtility.HtmlDecode(tagHtml)
             Else
                 Return ""
             End If
@@ -427,9 +425,9 @@ Public Class xHTML
         ' must keep the same length for positions to line up.
         Dim Html2 As String = html.ToLower
 
-        ' Only an exact name="value" with double quotes and no spaces around '=' matches, so ".a"
-        ' does not find class="a b".
-        Dim RS As String = "<[^>]*(" & AttrName & "=""" & AttrValue & """)[^>]*>"
+        ' Only an exact name="value" after whitespace, with double quotes and no spaces around '='
+        ' matches, so ".a" does not find class="a b" and "#a" does not find data-id="a".
+        Dim RS As String = "<[^>]*\s(" & AttrName & "=""" & AttrValue & """)[^>]*>"
         Dim RX As New Regex(RS)
         For Each M As Match In RX.Matches(Html2)
             ' Regex indexes are 0-based while Mid and InStr are 1-based, hence the +1.
@@ -443,16 +441,19 @@ Public Class xHTML
             Dim iMax As Integer = InStr(Mid(Html2, iMin), sMax) + sMax.Length - 1
             Dim sOuter As String = ""
             Do
-                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin) : Exit Do
+                ' With no closing tag at all (an input or img), the element is its opening tag.
+                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin, M.Length) : Exit Do
                 sOuter = Mid(html, iMin)
                 sOuter = Left(sOuter, iMax)
-                ' Balance check: count the opening tags of this name (self-closing ones included)
-                ' against the self-closing plus closing ones. For `<div id="a"><div>x</div></div>`
-                ' the first cut holds 2 openers and 1 closer, so the span grows to the next
-                ' "</div>".
-                Dim CMin As Integer = (New Regex("<(" & TagName & ")[^>]*>")).Matches(sOuter).Count
-                Dim CMax As Integer = (New Regex("(<(" & TagName & ")[^>]*\/>|<(\/){1}(" & TagName & ")[^>]*>)")).Matches(sOuter).Count
+                ' Balance check: count the opening tags of just this name, in any case (self-closing
+                ' ones included), against the self-closing plus closing ones. For
+                ' `<div id="a"><div>x</div></div>` the first cut holds 2 openers and 1 closer, so the
+                ' span grows to the next "</div>".
+                Dim CMin As Integer = (New Regex("<(" & TagName & ")(?=[\s/>])[^>]*>", RegexOptions.IgnoreCase)).Matches(sOuter).Count
+                Dim CMax As Integer = (New Regex("(<(" & TagName & ")(?=[\s/>])[^>]*\/>|<(\/){1}(" & TagName & ")(?=[\s>])[^>]*>)", RegexOptions.IgnoreCase)).Matches(sOuter).Count
                 If CMin <> CMax Then
+                    ' With no closing tag left, the element runs to the end.
+                    If InStr(Mid(Html2, iMin + sOuter.Length), sMax) = 0 Then sOuter = Mid(html, iMin) : Exit Do
                     ' Searching resumes right after the current span, and the distance to the end
                     ' of the next closing tag is added.
                     iMax = iMax + (InStr(Mid(Html2, iMin + sOuter.Length), sMax) + sMax.Length - 1)
@@ -485,9 +486,9 @@ Show:
         html = CleanHTML(TrimHTML(html))
         Dim Html2 As String = html.ToLower
 
-        ' TagName is neither lowered nor escaped, and the match runs on the lowered copy, so only
-        ' a lowercase tag name can match.
-        Dim RS As String = "<" & TagName & "[^>]*(" & AttrName & "=""" & AttrValue & """)[^>]*>"
+        ' TagName is lowered (not escaped), as the match runs on the lowered copy, and must end
+        ' there: "p#a" does not find <pre id="a">.
+        Dim RS As String = "<" & TagName.ToLower & "(?=\s)[^>]*\s(" & AttrName & "=""" & AttrValue & """)[^>]*>"
         Dim RX As New Regex(RS)
         For Each M As Match In RX.Matches(Html2)
             Dim iMin As Integer = (M.Index + 1)
@@ -497,12 +498,13 @@ Show:
             Dim iMax As Integer = InStr(Mid(Html2, iMin), sMax) + sMax.Length - 1
             Dim sOuter As String = ""
             Do
-                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin) : Exit Do
+                If iMax = sMax.Length - 1 Then sOuter = Mid(html, iMin, M.Length) : Exit Do
                 sOuter = Mid(html, iMin)
                 sOuter = Left(sOuter, iMax)
-                Dim CMin As Integer = (New Regex("<(" & TN & ")[^>]*>")).Matches(sOuter).Count
-                Dim CMax As Integer = (New Regex("(<(" & TN & ")[^>]*\/>|<(\/){1}(" & TN & ")[^>]*>)")).Matches(sOuter).Count
+                Dim CMin As Integer = (New Regex("<(" & TN & ")(?=[\s/>])[^>]*>", RegexOptions.IgnoreCase)).Matches(sOuter).Count
+                Dim CMax As Integer = (New Regex("(<(" & TN & ")(?=[\s/>])[^>]*\/>|<(\/){1}(" & TN & ")(?=[\s>])[^>]*>)", RegexOptions.IgnoreCase)).Matches(sOuter).Count
                 If CMin <> CMax Then
+                    If InStr(Mid(Html2, iMin + sOuter.Length), sMax) = 0 Then sOuter = Mid(html, iMin) : Exit Do
                     iMax = iMax + (InStr(Mid(Html2, iMin + sOuter.Length), sMax) + sMax.Length - 1)
                 Else
                     Exit Do
@@ -517,7 +519,8 @@ Show:
 
 #Region "Supporting Functions"
     Private Shared Function RegexReplace(OStr As String) As String
-        Dim Ss As String = "^ $ * + ? { } [ ] ( ) \ / |"
+        ' The backslash goes first, so the escapes added for the others are not escaped again.
+        Dim Ss As String = "\ ^ $ * + ? { } [ ] ( ) / |"
         Dim STr() As String = Ss.Split(" ")
         For Each S As String In STr
             OStr = OStr.Replace(S, "\" & S)
@@ -562,16 +565,19 @@ Show:
             Dim resultString As String = ""
             Dim sMin As String = "<" & TagName.ToLower
             Dim sMax As String = "</" & TagName.ToLower & ">"
-            Dim iMin As Integer = InStr(html2, sMin)
+            ' The whole tag name: "<b" does not find <br> or <body>. MT is the opening tag.
+            Dim MT As Match = New Regex(sMin & "(?=[\s/>])[^>]*>?").Match(html2)
+            Dim iMin As Integer = If(MT.Success, MT.Index + 1, 0)
             If iMin = 0 Then Exit Do
             Dim iMax As Integer = InStr(Mid(html2, iMin), sMax) + sMax.Length - 1
             Do
-                If iMax = sMax.Length - 1 Then resultString = Mid(html, iMin) : Exit Do
+                If iMax = sMax.Length - 1 Then resultString = Mid(html, iMin, MT.Length) : Exit Do
                 resultString = Mid(html, iMin)
                 resultString = Left(resultString, iMax)
-                Dim CMin As Integer = (New Regex("<(" & TagName & ")[^>]*>")).Matches(resultString).Count
-                Dim CMax As Integer = (New Regex("(<(" & TagName & ")[^>]*\/>|<(\/){1}(" & TagName & ")[^>]*>)")).Matches(resultString).Count
+                Dim CMin As Integer = (New Regex("<(" & TagName & ")(?=[\s/>])[^>]*>", RegexOptions.IgnoreCase)).Matches(resultString).Count
+                Dim CMax As Integer = (New Regex("(<(" & TagName & ")(?=[\s/>])[^>]*\/>|<(\/){1}(" & TagName & ")(?=[\s>])[^>]*>)", RegexOptions.IgnoreCase)).Matches(resultString).Count
                 If CMin <> CMax Then
+                    If InStr(Mid(html2, iMin + resultString.Length), sMax) = 0 Then resultString = Mid(html, iMin) : Exit Do
                     iMax = iMax + InStr(Mid(html2, iMin + resultString.Length), sMax) + sMax.Length - 1
                 Else
                     Exit Do
@@ -609,11 +615,12 @@ Show:
         html = html.Trim
         ID = ID.ToLower
         Dim html2 As String = html.ToLower
-        ' The name is matched case-insensitively on a lowered copy, but the value is cut from the
-        ' original, so its case is kept. Unlike xElement.Attr, this searches the whole string and
-        ' not just the opening tag.
-        If html2.IndexOf(ID) > -1 Then
-            html = Mid(html, html2.IndexOf(ID) + ID.Length + 3)
+        ' The name is matched whole, after whitespace, and case-insensitively on a lowered copy,
+        ' but the value is cut from the original, so its case is kept. Unlike xElement.Attr, this
+        ' searches the whole string and not just the opening tag.
+        Dim at As Match = New Regex("\s" & ID & "=""").Match(html2)
+        If at.Success Then
+            html = Mid(html, at.Index + ID.Length + 4)
             html = Left(html, html.IndexOf(""""))
             Return html
         Else
@@ -639,10 +646,10 @@ Show:
     ''' <returns>string containing HTML trimmed</returns>
     ''' <remarks></remarks>
     Public Shared Function TrimHTML(Html As String) As String
-        ' Drops every whitespace character that is followed by another one, and every newline,
-        ' carriage return and tab. "a  b" becomes "a b", but "a\nb" becomes "ab".
-        Dim rgx As New Regex("(\s(?=\s)|[\n\r\t]+)")
-        Html = rgx.Replace(Html, "")
+        ' Collapses every run of whitespace (newlines and tabs too) into one space. "a  b" and
+        ' "a\nb" both become "a b".
+        Dim rgx As New Regex("\s+")
+        Html = rgx.Replace(Html, " ")
         Return Html
     End Function
     ''' <summary>
@@ -689,7 +696,8 @@ EH:
     ''' <remarks></remarks>
     Public Shared Function PastHTML(html As String, str1 As String) As String
         ' InStr finds the first occurrence, so this returns the text after the first str1. For
-        ' example, "a=b=c" with "=" gives "b=c".
+        ' example, "a=b=c" with "=" gives "b=c". Without str1 there is nothing past it.
+        If InStr(html, str1) = 0 Then Return ""
         Return Mid(html, InStr(html, str1) + str1.Length)
     End Function
 #End Region
