@@ -39,7 +39,7 @@ Module Module1
             Dim txtfilewriter As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter("k:\edoka\jsonoutput.text", True)
             txtfilewriter.Write(jsonstring)
             txtfilewriter.Close()
-            Return StoredProcResults
+            Return dsResults
         Catch ex As Exception
         Finally
             oCommand.Dispose()
