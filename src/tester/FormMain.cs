@@ -304,7 +304,11 @@ namespace tester
             // not start from the first question.
             qusCon.initializeQuestion();
 
-            testCon.readQuestion(qusCon, this);
+            // With no question to read (all deleted or filtered out) the test ends at once.
+            if (RETURN_NG == testCon.readQuestion(qusCon, this))
+            {
+                Quit_ToolStripMenuItem_Click(sender, e);
+            }
 
             textBox_author.Text = testCon.getAuthor(qusCon);
             textBox_progress.Text = qusCon.getQuestionCount().ToString();

@@ -94,6 +94,19 @@ namespace Quiz.Tests
         }
 
         [Fact]
+        public void Q2_RunWithEveryQuestionDeleted_EndsAtOnce()
+        {
+            ui.Load(Ui.Data("quiz.xml"));
+            ui.ListTab();
+            foreach (ListViewItem item in ui.Get<ListView>("listView_qusItem").Items) item.Selected = true;
+            ui.Click("button1");
+            ui.Menu("Run_ToolStripMenuItem");
+            Assert.False(ui.Get<Button>("button_next").Enabled);
+            ui.Click("button_next");
+            Assert.Empty(ui.Column(0));
+        }
+
+        [Fact]
         public void Q3_Filter_KeepsMatchingRowsAndCancelKeepsAll()
         {
             ui.Load(Ui.Data("quiz.xml"));
