@@ -300,15 +300,13 @@ namespace tester
             // nothing.
             if (index >= 1)
             {
-                XmlNode q = qusXml.DocumentElement;
                 XmlNode info = qusXml.SelectSingleNode("(//info)[" + index + "]");
 
                 if (info != null)
                 {
-                    // RemoveChild on the root needs info to be its direct child, otherwise it
-                    // throws ArgumentException. Later infos shift down one position, and
-                    // questionCount is not adjusted.
-                    q.RemoveChild(info);
+                    // The info is removed from its own parent, which need not be the root. Later
+                    // infos shift down one position, and questionCount is not adjusted.
+                    info.ParentNode.RemoveChild(info);
                 }
             }
         }

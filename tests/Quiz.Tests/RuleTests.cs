@@ -118,6 +118,11 @@ namespace Quiz.Tests
             q.getQuestionInformation(ref items);
             Assert.Equal(new[] { "a", "c" }, items.Select(i => i.id));
             Assert.Equal("c", ((System.Xml.XmlElement)q.getIndexQuestion(2)).GetAttribute("id"));
+
+            q = Open("<questions><group>" + Info("a", Text(Ans(100, "x"))) + Info("b", Text(Ans(100, "x"))) + "</group></questions>");
+            q.removeQuestion(1);
+            Assert.Equal("b", ((System.Xml.XmlElement)q.getIndexQuestion(1)).GetAttribute("id"));
+            Assert.Null(q.getIndexQuestion(2));
         }
 
         [Fact]
