@@ -210,9 +210,12 @@ namespace tester
             {
                 return null;
             }
-            // The count advances even when null came back. For example, with three infos the
-            // fourth call returns null and leaves questionCount at 5.
-            questionCount++;
+            // The count advances only when a question came back. For example, with three infos
+            // the fourth call returns null and leaves questionCount at 4.
+            if (this.currentQuestion != null)
+            {
+                questionCount++;
+            }
             return this.currentQuestion;
         }
 

@@ -102,7 +102,7 @@ namespace Quiz.Tests
             Assert.Equal(new[] { "a", "b", "c" }, ids);
             Assert.Equal(3u, q.getQuestionCount());
             Assert.Null(q.getNextQuestion());
-            Assert.Equal(4u, q.getQuestionCount());
+            Assert.Equal(3u, q.getQuestionCount());
             q.initializeQuestion();
             Assert.Equal(1u, q.getQuestionCount());
         }
