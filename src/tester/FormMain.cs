@@ -731,8 +731,8 @@ namespace tester
             string[] row;
             foreach (questionItem qi in qiList)
             {
-                // Column order is result, kind, id, date, author, tag. The ID column (2) and the
-                // date column (3) are used by index in ColumnClick and FormMain_Load.
+                // Column order is result, kind, id, date, author, tag. The date column (3) is
+                // used by index in FormMain_Load.
                 row = new string[] { qi.result, qi.kind, qi.id, qi.date,qi.author,qi.tag };
                 listView_qusItem.Items.Add(new ListViewItem(row));
             }
@@ -1128,15 +1128,15 @@ namespace tester
             listViewItemSorter.Column = e.Column;
 
 
-            Dictionary<string, int> dic = new Dictionary<string, int>();
+            Dictionary<ListViewItem, int> dic = new Dictionary<ListViewItem, int>();
             dic.Clear();
 
-            // Each row's ID maps to its position before sorting. Duplicate IDs keep only the last
-            // position.
+            // Each row maps to its position before sorting. The row itself is the key, so rows
+            // with the same or no ID keep their own positions.
             for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
             {
                 // ソート前の位置取得
-                dic[listView_qusItem.Items[index1].SubItems[2].Text] = index1;
+                dic[listView_qusItem.Items[index1]] = index1;
 
             }
 
@@ -1159,9 +1159,9 @@ namespace tester
 
             for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
             {
-                // ソート後の同じIDの位置取得
+                // ソート後の同じ行の位置取得
                 int index2 = 0;
-                if (false == dic.TryGetValue(listView_qusItem.Items[index1].SubItems[2].Text, out index2))
+                if (false == dic.TryGetValue(listView_qusItem.Items[index1], out index2))
                 {
                     MessageBox.Show("ソートで予期せぬ異常が発生。データが不完全になっています。ツールを一旦終了させてください。");
                 }

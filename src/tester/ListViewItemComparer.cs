@@ -132,12 +132,17 @@ namespace tester
                     result = String.Compare(itemx.SubItems[_column].Text, itemy.SubItems[_column].Text);
                     break;
                 case ComparerMode.Integer:
-                    // Int32.Parse and DateTime.Parse throw on empty or unparsable cell text, and
-                    // the exception propagates out of Compare.
+                    // Int32.Parse throws on empty or unparsable cell text, and the exception
+                    // propagates out of Compare.
                     result = Int32.Parse(itemx.SubItems[_column].Text).CompareTo(Int32.Parse(itemy.SubItems[_column].Text));
                     break;
                 case ComparerMode.DateTime:
-                    result = DateTime.Compare(DateTime.Parse(itemx.SubItems[_column].Text), DateTime.Parse(itemy.SubItems[_column].Text));
+                    // An empty or unparsable date (the date attribute is optional) counts as
+                    // DateTime.MinValue, so it sorts before every date.
+                    DateTime datex, datey;
+                    DateTime.TryParse(itemx.SubItems[_column].Text, out datex);
+                    DateTime.TryParse(itemy.SubItems[_column].Text, out datey);
+                    result = DateTime.Compare(datex, datey);
                     break;
             }
 

@@ -150,6 +150,21 @@ namespace Quiz.Tests
         }
 
         [Fact]
+        public void Q5_SortWithoutIdsOrADate_KeepsEveryQuestion()
+        {
+            string file = Path.Combine(dir, "noid.xml");
+            File.WriteAllText(file, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Ui.Data("quiz.xml")), " id=\"q00.\"| date=\"2024-01-15\"", ""));
+            ui.Load(file);
+            ui.ListTab();
+            ui.Handler("listView_qusItem_ColumnClick", new ColumnClickEventArgs(3));
+            string[] dates = { "", "2022-07-07", "2023-12-24", "2024-03-01" };
+            Assert.Equal(dates, ui.Column(3));
+            file = Path.Combine(dir, "sorted.xml");
+            ui.Save("Export_Question_ToolStripMenuItem", file);
+            Assert.Equal(dates, Ids(file, "date"));
+        }
+
+        [Fact]
         public void Q6_DoubleClick_ShowsQuestionHintAnswerExplanation()
         {
             ui.Load(Ui.Data("quiz.xml"));
@@ -208,11 +223,11 @@ namespace Quiz.Tests
             Assert.Equal("tester のバージョン情報|バージョン 1.0.0.0\ntester", ui.Seen.Single());
         }
 
-        static string[] Ids(string file)
+        static string[] Ids(string file, string attribute = "id")
         {
             var doc = new System.Xml.XmlDocument();
             doc.Load(file);
-            return doc.SelectNodes("//info").Cast<System.Xml.XmlElement>().Select(e => e.GetAttribute("id")).ToArray();
+            return doc.SelectNodes("//info").Cast<System.Xml.XmlElement>().Select(e => e.GetAttribute(attribute)).ToArray();
         }
     }
 }
