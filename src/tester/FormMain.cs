@@ -698,24 +698,28 @@ namespace tester
                     // Each reference is set to null after removal so the null checks elsewhere see
                     // the slot as empty.
                     tabPage1.Controls.Remove(textBox_answer[i]);
+                    textBox_answer[i].Dispose();
                     textBox_answer[i] = null;
                 }
 
                 if (null != label_answerCaption[i])
                 {
                     tabPage1.Controls.Remove(label_answerCaption[i]);
+                    label_answerCaption[i].Dispose();
                     label_answerCaption[i] = null;
                 }
 
                 if (null != comboBox_answer[i])
                 {
                     tabPage1.Controls.Remove(comboBox_answer[i]);
+                    comboBox_answer[i].Dispose();
                     comboBox_answer[i] = null;
                 }
 
                 if (null != label_rightAnswer[i])
                 {
                     tabPage1.Controls.Remove(label_rightAnswer[i]);
+                    label_rightAnswer[i].Dispose();
                     label_rightAnswer[i] = null;
                 }
             }
