@@ -849,13 +849,14 @@ namespace tester
 
                     writer.Close();
                 }
-                catch
+                catch (Exception ex)
                 {
                     // Close() で例外が発生した場合でも、ストリームを終了させる必要がある
                     if (null != writer)
                     {
                         writer.Close();
                     }
+                    MessageBox.Show(fileFullPath + "への出力に失敗しました。\r\n" + ex.Message, "テスト結果の出力");
                 }
             }
         }
