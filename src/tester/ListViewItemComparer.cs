@@ -117,15 +117,16 @@ namespace tester
             ListViewItem itemy = (ListViewItem)y;
 
             // 列ごとの比較モードの設定値があるとき、比較モード設定
+            ComparerMode mode = _mode;
             if (_columnModes != null && _columnModes.Length > _column)
             {
-                // The per-column mode overwrites _mode and stays there, so Mode afterwards reports
-                // it. A column past the array's end reuses whatever mode was left behind.
-                _mode = _columnModes[_column];
+                // The per-column mode applies to this comparison only; Mode keeps the caller's
+                // mode, which a column past the array's end uses.
+                mode = _columnModes[_column];
             }
 
             // 列の値を比較
-            switch (_mode)
+            switch (mode)
             {
                 case ComparerMode.String:
                     // String.Compare uses the current culture.
