@@ -406,9 +406,10 @@ namespace tester
 					XmlElement elem = (XmlElement)box;
 
 					attr = elem.GetAttribute("questionType");
-					// One "description" box makes the whole question descriptive. Otherwise choice
-					// is returned, including with no boxes or no current question.
-					if (attr == "description")
+					// One box that is not "choice" (shown as a text box) makes the whole question
+					// descriptive. Otherwise choice is returned, including with no boxes or no
+					// current question.
+					if (attr != "choice")
 					{
 						return QUESTION_TYPE_DESCRIPTION;
 					}
