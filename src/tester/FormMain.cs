@@ -304,7 +304,11 @@ namespace tester
             // not start from the first question.
             qusCon.initializeQuestion();
 
-            testCon.readQuestion(qusCon, this);
+            // With no question to read (all deleted or filtered out) the test ends at once.
+            if (RETURN_NG == testCon.readQuestion(qusCon, this))
+            {
+                Quit_ToolStripMenuItem_Click(sender, e);
+            }
 
             textBox_author.Text = testCon.getAuthor(qusCon);
             textBox_progress.Text = qusCon.getQuestionCount().ToString();
@@ -694,24 +698,28 @@ namespace tester
                     // Each reference is set to null after removal so the null checks elsewhere see
                     // the slot as empty.
                     tabPage1.Controls.Remove(textBox_answer[i]);
+                    textBox_answer[i].Dispose();
                     textBox_answer[i] = null;
                 }
 
                 if (null != label_answerCaption[i])
                 {
                     tabPage1.Controls.Remove(label_answerCaption[i]);
+                    label_answerCaption[i].Dispose();
                     label_answerCaption[i] = null;
                 }
 
                 if (null != comboBox_answer[i])
                 {
                     tabPage1.Controls.Remove(comboBox_answer[i]);
+                    comboBox_answer[i].Dispose();
                     comboBox_answer[i] = null;
                 }
 
                 if (null != label_rightAnswer[i])
                 {
                     tabPage1.Controls.Remove(label_rightAnswer[i]);
+                    label_rightAnswer[i].Dispose();
                     label_rightAnswer[i] = null;
                 }
             }
@@ -727,8 +735,8 @@ namespace tester
             string[] row;
             foreach (questionItem qi in qiList)
             {
-                // Column order is result, kind, id, date, author, tag. The ID column (2) and the
-                // date column (3) are used by index in ColumnClick and FormMain_Load.
+                // Column order is result, kind, id, date, author, tag. The date column (3) is
+                // used by index in FormMain_Load.
                 row = new string[] { qi.result, qi.kind, qi.id, qi.date,qi.author,qi.tag };
                 listView_qusItem.Items.Add(new ListViewItem(row));
             }
@@ -841,13 +849,14 @@ namespace tester
 
                     writer.Close();
                 }
-                catch
+                catch (Exception ex)
                 {
                     // Close() で例外が発生した場合でも、ストリームを終了させる必要がある
                     if (null != writer)
                     {
                         writer.Close();
                     }
+                    MessageBox.Show(fileFullPath + "への出力に失敗しました。\r\n" + ex.Message, "テスト結果の出力");
                 }
             }
         }
@@ -1124,15 +1133,15 @@ namespace tester
             listViewItemSorter.Column = e.Column;
 
 
-            Dictionary<string, int> dic = new Dictionary<string, int>();
+            Dictionary<ListViewItem, int> dic = new Dictionary<ListViewItem, int>();
             dic.Clear();
 
-            // Each row's ID maps to its position before sorting. Duplicate IDs keep only the last
-            // position.
+            // Each row maps to its position before sorting. The row itself is the key, so rows
+            // with the same or no ID keep their own positions.
             for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
             {
                 // ソート前の位置取得
-                dic[listView_qusItem.Items[index1].SubItems[2].Text] = index1;
+                dic[listView_qusItem.Items[index1]] = index1;
 
             }
 
@@ -1155,9 +1164,9 @@ namespace tester
 
             for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
             {
-                // ソート後の同じIDの位置取得
+                // ソート後の同じ行の位置取得
                 int index2 = 0;
-                if (false == dic.TryGetValue(listView_qusItem.Items[index1].SubItems[2].Text, out index2))
+                if (false == dic.TryGetValue(listView_qusItem.Items[index1], out index2))
                 {
                     MessageBox.Show("ソートで予期せぬ異常が発生。データが不完全になっています。ツールを一旦終了させてください。");
                 }

@@ -117,27 +117,33 @@ namespace tester
             ListViewItem itemy = (ListViewItem)y;
 
             // 列ごとの比較モードの設定値があるとき、比較モード設定
+            ComparerMode mode = _mode;
             if (_columnModes != null && _columnModes.Length > _column)
             {
-                // The per-column mode overwrites _mode and stays there, so Mode afterwards reports
-                // it. A column past the array's end reuses whatever mode was left behind.
-                _mode = _columnModes[_column];
+                // The per-column mode applies to this comparison only; Mode keeps the caller's
+                // mode, which a column past the array's end uses.
+                mode = _columnModes[_column];
             }
 
             // 列の値を比較
-            switch (_mode)
+            switch (mode)
             {
                 case ComparerMode.String:
                     // String.Compare uses the current culture.
                     result = String.Compare(itemx.SubItems[_column].Text, itemy.SubItems[_column].Text);
                     break;
                 case ComparerMode.Integer:
-                    // Int32.Parse and DateTime.Parse throw on empty or unparsable cell text, and
-                    // the exception propagates out of Compare.
+                    // Int32.Parse throws on empty or unparsable cell text, and the exception
+                    // propagates out of Compare.
                     result = Int32.Parse(itemx.SubItems[_column].Text).CompareTo(Int32.Parse(itemy.SubItems[_column].Text));
                     break;
                 case ComparerMode.DateTime:
-                    result = DateTime.Compare(DateTime.Parse(itemx.SubItems[_column].Text), DateTime.Parse(itemy.SubItems[_column].Text));
+                    // An empty or unparsable date (the date attribute is optional) counts as
+                    // DateTime.MinValue, so it sorts before every date.
+                    DateTime datex, datey;
+                    DateTime.TryParse(itemx.SubItems[_column].Text, out datex);
+                    DateTime.TryParse(itemy.SubItems[_column].Text, out datey);
+                    result = DateTime.Compare(datex, datey);
                     break;
             }
 

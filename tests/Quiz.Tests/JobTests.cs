@@ -94,6 +94,19 @@ namespace Quiz.Tests
         }
 
         [Fact]
+        public void Q2_RunWithEveryQuestionDeleted_EndsAtOnce()
+        {
+            ui.Load(Ui.Data("quiz.xml"));
+            ui.ListTab();
+            foreach (ListViewItem item in ui.Get<ListView>("listView_qusItem").Items) item.Selected = true;
+            ui.Click("button1");
+            ui.Menu("Run_ToolStripMenuItem");
+            Assert.False(ui.Get<Button>("button_next").Enabled);
+            ui.Click("button_next");
+            Assert.Empty(ui.Column(0));
+        }
+
+        [Fact]
         public void Q3_Filter_KeepsMatchingRowsAndCancelKeepsAll()
         {
             ui.Load(Ui.Data("quiz.xml"));
@@ -134,6 +147,21 @@ namespace Quiz.Tests
             string file = Path.Combine(dir, "sorted.xml");
             ui.Save("Export_Question_ToolStripMenuItem", file);
             Assert.Equal(new[] { "q001", "q003", "q002", "q004" }, Ids(file));
+        }
+
+        [Fact]
+        public void Q5_SortWithoutIdsOrADate_KeepsEveryQuestion()
+        {
+            string file = Path.Combine(dir, "noid.xml");
+            File.WriteAllText(file, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Ui.Data("quiz.xml")), " id=\"q00.\"| date=\"2024-01-15\"", ""));
+            ui.Load(file);
+            ui.ListTab();
+            ui.Handler("listView_qusItem_ColumnClick", new ColumnClickEventArgs(3));
+            string[] dates = { "", "2022-07-07", "2023-12-24", "2024-03-01" };
+            Assert.Equal(dates, ui.Column(3));
+            file = Path.Combine(dir, "sorted.xml");
+            ui.Save("Export_Question_ToolStripMenuItem", file);
+            Assert.Equal(dates, Ids(file, "date"));
         }
 
         [Fact]
@@ -195,11 +223,11 @@ namespace Quiz.Tests
             Assert.Equal("tester のバージョン情報|バージョン 1.0.0.0\ntester", ui.Seen.Single());
         }
 
-        static string[] Ids(string file)
+        static string[] Ids(string file, string attribute = "id")
         {
             var doc = new System.Xml.XmlDocument();
             doc.Load(file);
-            return doc.SelectNodes("//info").Cast<System.Xml.XmlElement>().Select(e => e.GetAttribute("id")).ToArray();
+            return doc.SelectNodes("//info").Cast<System.Xml.XmlElement>().Select(e => e.GetAttribute(attribute)).ToArray();
         }
     }
 }
