@@ -96,13 +96,13 @@ namespace DMX_
         /// </summary>
         /// <param name="p"></param>
         /// <param name="response">the respons, de size is 64 bytes</param>
-        /// <param name="lenght">This is the lenghtof
-        /// the resposne message, not needed by Get</param>
+        /// <param name="lenght">This is the size of response,
+        /// passed to Get as the reply capacity</param>
         /// <returns></returns>
         public unsafe int getQuequeMessage(byte* p, byte[] response, byte lenght)
         {
             byte[] data = { 0x01, 0x00 };
-            uint responseLen = 0;
+            uint responseLen = lenght;
             data[0] = 0x01;
             // The two-byte data array is passed with a length of 0x01 and PID 32, so only its
             // first byte is sent.
@@ -383,8 +383,8 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            // Sends length 2 with null data for this GET.
-            RDMGet(p, 0xE0, 0x02, null, Response, &max_size, 200, 0, &responseType);
+            // This GET carries no parameter data.
+            RDMGet(p, 0xE0, 0x00, null, Response, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getDMXpersonalityDescription(byte* p, byte[] Response, int j)
@@ -396,9 +396,9 @@ namespace DMX_
             ushort responseType = 0;
 
 
-            // The personality index is cast to a byte, so j must be 0..255. The length passed is 2
-            // while the data array holds only one byte.
-            RDMGet(p, 0xE1, 0x02, PersonalityDescriptionNumber, Response, &max_size, 200, 0, &responseType);
+            // The personality index is cast to a byte, so j must be 0..255. That one byte is the
+            // whole parameter data.
+            RDMGet(p, 0xE1, 0x01, PersonalityDescriptionNumber, Response, &max_size, 200, 0, &responseType);
             return responseType;
         }
         #endregion //GET RDM functions
@@ -408,7 +408,7 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMSet(p, 0x1000, 150, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
+            RDMSet(p, 0x1000, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -425,14 +425,14 @@ namespace DMX_
             return SetGeneralRdMfunctions(p, Response_Data, Send_Data, 0xf0);
         }
         /// <summary>
-        /// Overload for standard sets: always passes a data length of 150 and a 200 ms timeout,
-        /// whatever the size of sendData.
+        /// Overload for standard sets: always passes a data length of 2 (the start address, its
+        /// only caller) and a 200 ms timeout, whatever the size of sendData.
         /// </summary>
         private unsafe static int SetGeneralRdMfunctions(byte* p, byte[] responseData, byte[] sendData, int rdMcode)
         {
             uint maxSize = 150;
             ushort responseType = 0;
-            RDMSet(p, rdMcode, 150, sendData, responseData, &maxSize, 200, 0, &responseType);
+            RDMSet(p, rdMcode, 2, sendData, responseData, &maxSize, 200, 0, &responseType);
             return responseType;
         }
 
@@ -458,8 +458,8 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            // Passes length 150, so Send_Data is expected to be at least that long.
-            RDMSet(p, 0xE0, 150, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
+            // Sends the one-byte personality number from Send_Data[0].
+            RDMSet(p, 0xE0, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -511,8 +511,9 @@ namespace DMX_
 
 
                 // responseLen goes in as the buffer capacity (150) and is read back as the number
-                // of bytes returned. The loop below relies on the value after the call.
-                RDMGet(p, ParamCode, ParamPDL, null, preliminarResult, &responseLen, 200, 0, &responseType);
+                // of bytes returned. The loop below relies on the value after the call. The GET
+                // carries no parameter data.
+                RDMGet(p, ParamCode, 0, null, preliminarResult, &responseLen, 200, 0, &responseType);
                 // Weights for up to four bytes, lowest first, matching the reverse walk of the
                 // loop below.
                 int[] multiplicadorResult = { 1, 256, 256 * 256, 256 * 256 * 256 };
