@@ -91,7 +91,7 @@ namespace DMX_
             myListOfDevices[deviceNumber].setRdmProtocolVersion(data[0].ToString("X2") + data[1].ToString("X2"));         
             myListOfDevices[deviceNumber].setFootPrint(DMXOffset1 * 256 + DMXOffset2);
             myListOfDevices[deviceNumber].setSoftwareVersionID (System.Text.Encoding.UTF8.GetString(software));
-            myListOfDevices[deviceNumber].setNumberOfPersonalities(Personalities1 * 256 + Personalities2);
+            myListOfDevices[deviceNumber].setNumberOfPersonalities(Personalities2);
             myListOfDevices[deviceNumber].setDMXstartAddress(StartAdd1 * 256 + StartAdd2);
             myListOfDevices[deviceNumber].setSubDeviceCount(MSysAmount1 * 256 + MSysAmount2);
             myListOfDevices[deviceNumber].setSensorCount(Sensors);
@@ -113,7 +113,7 @@ namespace DMX_
 
             if (lampState[0] != 0xFF)
             { 
-                myListOfDevices[deviceNumber].setLampState(lampState[0] * 16777216 + lampState[1] * 65536 + lampState[2] * 256 + lampState[3]);
+                myListOfDevices[deviceNumber].setLampState(lampState[0]);
             }
 
             if (lampStrikes[0] != 0xFF)
@@ -197,7 +197,7 @@ namespace DMX_
         }
 
         /// <summary>
-        /// Text for the parameter data-type code. Any code outside 0 to 7 gives an empty string.
+        /// Text for the parameter data-type code. Any code outside 0 to 8 gives an empty string.
         /// </summary>
         public String dataType(int i)
         {
@@ -230,10 +230,14 @@ namespace DMX_
                     break;
 
                 case 6:
-                    data_Type = "Array of Unsigned 32-bit Words";
+                    data_Type = "Array of Signed 16-bit Words";
                     break;
 
                 case 7:
+                    data_Type = "Array of Unsigned 32-bit Words";
+                    break;
+
+                case 8:
                     data_Type = "Array of Signed 32-bit Words";
                     break;
 

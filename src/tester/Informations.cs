@@ -59,8 +59,7 @@ namespace Tester
                                                                     Response_Device_Info[11]);
                     myListOfDevices[iCounter].setDeviceModelID(Response_Device_Info[2]*256 + Response_Device_Info[3]);
                     
-                    myListOfDevices[iCounter].setNumberOfPersonalities(Response_Device_Info[12]*256+
-                        Response_Device_Info[13]);
+                    myListOfDevices[iCounter].setNumberOfPersonalities(Response_Device_Info[13]);
                     myListOfDevices[iCounter].setDMXstartAddress(Response_Device_Info[14]*256 +
                         Response_Device_Info[15]);
                     myListOfDevices[iCounter].setSubDeviceCount(Response_Device_Info[16] * 256 +
