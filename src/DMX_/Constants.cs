@@ -83,8 +83,8 @@ namespace DMX_
         public const int SlotInfo = 0x0120;
         public const int SlotDescription = 0x0121;
         public const int DefaultSlotValue = 0x0122;
-        public const int CapturePreset = 0x1040;
-        public const int PresetPlayback = 0x1041;
+        public const int CapturePreset = 0x1030;
+        public const int PresetPlayback = 0x1031;
         public const int DiscResponseLabel = 0x0019;
         public const int ResponseLabel = 0x001D;
         public const int FactoryDefaults = 0x0090;
