@@ -162,6 +162,7 @@ void GetDeviceID(int position, uint8_t *id)
 
 static void reply(const uint8_t *data, int length)
 {
+    if (request.size && *request.size < (uint32_t)length) length = (int)*request.size; /* the caller's capacity */
     if (request.out) memcpy(request.out, data, length);
     if (request.size) *request.size = (uint32_t)length;
     if (request.type) *request.type = 0;
@@ -196,8 +197,14 @@ static void get(device_t *d)
     case 0x0080: text(d->controller ? "Pixel controller" : "Pixel fixture"); break;
     case 0x0082: text(d->controller ? "Controller" : "Fixture"); break;
     case 0x1000: reply(&d->identify, 1); break;
-    case 0x00E0: data[0] = d->personality; data[1] = d->personalities; reply(data, 2); break;
-    case 0x00F0: data[0] = d->address >> 8; data[1] = d->address & 0xFF; reply(data, 2); break;
+    case 0x00E0: if (request.length) { nack(1); break; } data[0] = d->personality; data[1] = d->personalities; reply(data, 2); break;
+    case 0x00F0: if (request.length) { nack(1); break; } data[0] = d->address >> 8; data[1] = d->address & 0xFF; reply(data, 2); break;
+    case 0x00E1: /* DMX_PERSONALITY_DESCRIPTION: personality, footprint, no text */
+        if (request.length != 1 || !request.data) { nack(1); break; }
+        if (request.data[0] < 1 || request.data[0] > d->personalities) { nack(6); break; }
+        data[0] = request.data[0]; data[1] = d->footprint >> 8; data[2] = d->footprint & 0xFF;
+        reply(data, 3);
+        break;
     case 0x0020: /* QUEUED_MESSAGE */
         if (d->qcount) {
             reply(d->queue[d->qhead], 7);
@@ -241,13 +248,15 @@ static void set(device_t *d)
     int value;
     if (!p) { nack(1); return; }
     switch (request.pid) {
-    case 0x1000: d->identify = p[0] != 0; reply(p, 0); break;
+    case 0x1000: if (request.length != 1) { nack(1); return; } d->identify = p[0] != 0; reply(p, 0); break;
     case 0x00E0:
+        if (request.length != 1) { nack(1); return; }
         if (p[0] < 1 || p[0] > d->personalities) { nack(6); return; }
         d->personality = p[0];
         reply(p, 0);
         break;
     case 0x00F0:
+        if (request.length != 2) { nack(1); return; }
         value = p[0] * 256 + p[1];
         if (value < 1 || value > 512) { nack(6); return; }
         d->address = (uint16_t)value;
