@@ -13,7 +13,9 @@
  *
  * Environment: ENTTEC_CONTROLLER (1, 0 for none), ENTTEC_FIXTURES (6), ENTTEC_MODEL (17),
  * ENTTEC_FOOTPRINT (2); ENTTEC_TRACE names a file that gets one line per flash step and
- * per address a fixture takes.
+ * per address a fixture takes; ENTTEC_UNPLUGGED (0), read on every request, is a bit mask of
+ * unplugged fixtures (1 << (n - 1) for fixture n, n up to 31), which then neither answer nor
+ * are found.
  */
 #include <pthread.h>
 #include <stdint.h>
@@ -94,10 +96,12 @@ static void load_bus(void)
     }
 }
 
-/* A fixture hears RDM when there is no controller or the controller repeats (personality 9). */
+/* A fixture hears RDM when it is plugged in and there is no controller or the controller
+ * repeats (personality 9). */
 static int reachable(const device_t *d)
 {
-    return d->controller || !bus[0].controller || bus[0].personality == 9;
+    return d->controller || (!(env("ENTTEC_UNPLUGGED", 0) >> (d->uid[5] - 1) & 1)
+                             && (!bus[0].controller || bus[0].personality == 9));
 }
 
 static device_t *find(const uint8_t *uid)
@@ -253,7 +257,7 @@ static void set(device_t *d)
         d->address = (uint16_t)value;
         reply(p, 0);
         break;
-    case 0xF0CA: d->model = p[0]; reply(p, 0); break;
+    case 0xF0CA: d->model = request.length > 1 ? p[0] * 256 + p[1] : p[0]; reply(p, 0); break;
     case 0xFFDF:
         d->boot = p[0] != 0;
         trace(d, d->boot ? "bootloader on" : "bootloader off", 0, 0, 0);
