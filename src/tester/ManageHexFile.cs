@@ -39,11 +39,12 @@ namespace Tester
         private int getNumberOfPages(List<IntelHexPage> myFirstList, int lineNumber, int offsetCalculated)
         {
                 // Returns the highest page index rather than a count; createNpages compensates by
-                // looping with <=. Example: a top offset of 0x01C0 gives 448/64 = 7, so pages 0 to
-                // 7 are created.
-                foreach (byte[] offset in myFirstList.Select(t => t.GetOffset()))
+                // looping with <=. Example: a top line ending at 0x01C7 gives 455/64 = 7, so pages 0
+                // to 7 are created. The last byte of each line counts, as a line may cross a page.
+                foreach (IntelHexPage line in myFirstList)
                 {
-                    int offsetTemp = (offset[2] * 256 + offset[3]) / 64;
+                    byte[] offset = line.GetOffset();
+                    int offsetTemp = (offset[2] * 256 + offset[3] + line.GetData().Length - 1) / 64;
                     if (offsetCalculated < offsetTemp)
                         offsetCalculated = offsetTemp;
                 }
@@ -85,11 +86,10 @@ namespace Tester
                     if (myListOfLines[i].GetExtendedOffeset()[0] == 0 &&
                     myListOfLines[i].GetExtendedOffeset()[1] == 0)
                     {
-                        // A line crossing a 64-byte boundary loses its overflow through
-                        // SetDataWithIndex's bound check. Lines use a 16-byte padded buffer, so
-                        // trailing 0xFF padding is also written.
-                        myListOfPages[getPageNumber(myListOfLines[i].GetOffset())].SetDataWithIndex(myListOfLines[i].GetData()[j],
-                        getPositionInsideThePage(myListOfLines[i].GetOffset()) + j);
+                        // A line crossing a 64-byte boundary goes on into the next page.
+                        int position = getPositionInsideThePage(myListOfLines[i].GetOffset()) + j;
+                        myListOfPages[getPageNumber(myListOfLines[i].GetOffset()) + position / 64].SetDataWithIndex(myListOfLines[i].GetData()[j],
+                        position % 64);
                     }
                 }
             }
@@ -178,6 +178,8 @@ namespace Tester
             {
                 intelHexFile[i] = myHexFile.ReadChar().ToString();
             }
+            // Closed before parsing, so a bad line does not leave the file open.
+            myHexFile.Close();
 
             for (long i = 0; i < intelHexFileCoutn; i++)
             {
@@ -236,9 +238,9 @@ namespace Tester
             tempHex.SetOffset(tempOffset);
 
             int counter = 0;
-            // The buffer is fixed at 16 bytes, so records longer than 16 bytes will not fit.
-            byte[] data = Enumerable.Repeat<byte>(0xff, 16).ToArray();
-            byte[] tempData = new byte[16];
+            // The buffers hold exactly the record's bytes, whatever its length.
+            byte[] data = Enumerable.Repeat<byte>(0xff, tempNumberOfBytesInTheLine).ToArray();
+            byte[] tempData = new byte[tempNumberOfBytesInTheLine];
             for (int j = 0; j < tempNumberOfBytesInTheLine * 2; j += 2)
             {
                 data[counter] = Convert.ToByte(intelHexFile[intelHexFileIndex + 9 + j] + intelHexFile[intelHexFileIndex + 10 + j], 16);

@@ -142,6 +142,23 @@ public class FixtureRuleTests
         Assert.StartsWith("Dati non corretti", error.Message);
     }
 
+    // A record crossing from one 64-byte page into the next, and a 32-byte record.
+    [Fact]
+    public void HexFileTakesRecordsCrossingAPageAndLongRecords()
+    {
+        ManageHexFile file = new ManageHexFile(new PaseoPixelTester(null, null, 1));
+        List<IntelHexPage> pages = file.ReadFileHex(Hex.Write(new[] {
+            ":1000380038393A3B3C3D3E3F4041424344454647C0", ":00000001FF" }));
+        Assert.Equal(2, pages.Count);
+        Assert.Equal(Enumerable.Range(0x38, 16).Select(i => (byte)i), pages[0].GetData().Skip(0x38).Concat(pages[1].GetData().Take(8)));
+        Assert.Equal(0xFF, pages[1].GetData()[8]);
+
+        pages = file.ReadFileHex(Hex.Write(new[] {
+            ":20000000000102030405060708090A0B0C0D0E0F101112131415161718191A1B1C1D1E1FF0", ":00000001FF" }));
+        Assert.Equal(Enumerable.Range(0, 32).Select(i => (byte)i), pages[0].GetData().Take(32));
+        Assert.Equal(0xFF, pages[0].GetData()[32]);
+    }
+
     [Fact]
     public void OrderDevicesSortsByStartAddressKeepingEqualOnesInOrder()
     {
