@@ -85,9 +85,7 @@ namespace Tester
             return description;
         }
         /// <summary>
-        /// Controller models are 14, 15 and 16. Note that 16 is marked as a controller although its
-        /// description is a fixture, so the tester never flashes it and gives it address 39.
-        /// Anything unlisted returns false.
+        /// Controller models are 14 and 15. Anything unlisted returns false.
         /// </summary>
         public bool isController(int modelID) {
 
@@ -142,7 +140,7 @@ namespace Tester
                     controller = true;
                     break;
                 case 16:
-                    controller = true;
+                    controller = false;
                     break;
                 case 17:
                     controller = false;

@@ -177,7 +177,7 @@ public class FixtureRuleTests
     [Fact]
     public void ModelTableMarksControllers()
     {
-        Assert.Equal(new[] { false, true, true, true, false, false },
+        Assert.Equal(new[] { false, true, true, false, false, false },
             new[] { 13, 14, 15, 16, 17, 99 }.Select(m =>
             {
                 Dispositivo d = new Dispositivo();
