@@ -14,7 +14,7 @@ namespace Tester
         private byte[] Response_Device_Model = new byte[150];
         private byte[] ResponseIdentify = new byte[150];
         private byte[] Response_Device_Label = new byte[150];
-        private int[] DeviceTipesCounter = new int[1024];
+        private int[] DeviceTipesCounter = new int[65536];
 
         [DllImport("enttec.dll", EntryPoint = "RDMGet")]
         public static extern unsafe void RDMGet(byte* SerialNum,
@@ -22,10 +22,10 @@ namespace Tester
             ushort Sub_Device, ushort* ResponseType);
 
         /// <summary>
-        /// result is passed by value, so the summary built here does not reach the caller. Devices
+        /// result is passed by reference, so the summary built here reaches the caller. Devices
         /// are appended to the list, so indexing by iCounter assumes the list starts empty.
         /// </summary>
-        public unsafe void get(List<Dispositivo> myListOfDevices, int totalDeviceCount, string result)
+        public unsafe void get(List<Dispositivo> myListOfDevices, int totalDeviceCount, ref string result)
         {
             result ="Sono Stati Trovati: \n\r" ;
             for (int iCounter = 0; iCounter < totalDeviceCount; iCounter++)
@@ -68,12 +68,11 @@ namespace Tester
                     myListOfDevices[iCounter].setSensorCount(Response_Device_Info[18]);
                     myListOfDevices[iCounter].setIdentify(ResponseIdentify);
                 }
-                // Tallies devices per model ID. A model ID of 1024 or above would index past the
-                // 1024-entry counter array.
+                // Tallies devices per model ID; the counter array covers every 16-bit model ID.
                 DeviceTipesCounter[myListOfDevices[iCounter].getDeviceModelID()]++;
             }
 
-            for (int DeviceIndex = 0; DeviceIndex < 1024; DeviceIndex++)
+            for (int DeviceIndex = 0; DeviceIndex < 65536; DeviceIndex++)
             {
                 int modelCount = DeviceTipesCounter[DeviceIndex];
                 if (modelCount > 0)

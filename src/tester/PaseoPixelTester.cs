@@ -105,7 +105,7 @@ namespace Tester
                 setTextFromForm("Found " + totalDeviceCount.ToString() + " devices");
                
                 myThread.startThread();
-                state = 1; myInformation.get(myListOfDevices, totalDeviceCount, customLabel);
+                state = 1; myInformation.get(myListOfDevices, totalDeviceCount, ref customLabel);
 
                 // Fewer than 7 devices is taken to mean the controller is not yet repeating to the
                 // fixtures. If discovery returns devices but fills none into the list, index 0

@@ -2,7 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Threading;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using DMX_;
 using Tester;
@@ -46,7 +48,7 @@ public class FixtureRunTests
             "455300010001 bootloader off" }, flashing);
     }
 
-    // P1 discovery, and the fields Informations takes from DEVICE_INFO.
+    // P1 discovery, and the fields Informations takes from DEVICE_INFO, also a 16-bit model ID.
     [Fact]
     public void DiscoveryFindsControllerAndFixturesWithTheirDeviceInfo()
     {
@@ -54,9 +56,21 @@ public class FixtureRunTests
         PaseoPixelTester tester = new PaseoPixelTester(thread, new Form1(), 1);
         Assert.Equal(7, tester.discoveryPaseo());
 
+        string summary = "";
         List<Dispositivo> devices = new List<Dispositivo>();
-        new Informations().get(devices, 7, "");
-        thread.closeComunication();
+        new Informations().get(devices, 7, ref summary);
+        List<Dispositivo> again = new List<Dispositivo>();
+        try
+        {
+            SetModel(devices[6].getDevID(), 1024);
+            new Informations().get(again, 7, ref summary);
+        }
+        finally
+        {
+            SetModel(devices[6].getDevID(), 17);
+            thread.closeComunication();
+        }
+        Assert.Equal(1024, again[6].getDeviceModelID());
         Assert.Equal(new[] { 15, 17, 17, 17, 17, 17, 17 }, devices.Select(d => d.getDeviceModelID()));
         Assert.Equal(new[] { true, false, false, false, false, false, false }, devices.Select(d => d.isController()));
         Assert.Equal("455300010003", devices[3].getDeviceID());
@@ -82,6 +96,32 @@ public class FixtureRunTests
         Assert.Equal("", tester.start(1));
         Assert.Equal(0, tester.discoveryPaseo());
         Assert.Equal("Thread Stopped", tester.checkIfAddressingIsCorrect());
+    }
+
+    // Sets ENTTEC_UNPLUGGED to mask once the trace has a line with text.
+    static IDisposable WhenTraced(string trace, string text, string mask)
+    {
+        CancellationTokenSource stop = new CancellationTokenSource();
+        new Thread(() =>
+        {
+            while (!stop.IsCancellationRequested && !File.ReadAllText(trace).Contains(text))
+                Thread.Sleep(20);
+            if (!stop.IsCancellationRequested)
+                Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", mask);
+        }) { IsBackground = true }.Start();
+        return stop;
+    }
+
+    [DllImport("enttec.dll")]
+    static extern void RDMSet(byte[] uid, int pid, byte length, byte[] data, byte[] reply, ref uint size,
+        uint timeout, ushort subDevice, ref ushort type);
+
+    // The model-ID set, with a 16-bit ID.
+    static void SetModel(byte[] uid, int model)
+    {
+        uint size = 0;
+        ushort type = 0;
+        RDMSet(uid, 0xF0CA, 2, new[] { (byte)(model >> 8), (byte)model }, null, ref size, 200, 0, ref type);
     }
 
     // Presses Yes on the "Are all the Lamps On?" box the run shows on this thread.
