@@ -76,7 +76,7 @@ namespace Tester
         /// <summary>
         /// Returns the number of devices found, or 0 when the thread has been stopped. When a
         /// controller is found among fewer than 7 devices it is put in repeater mode and discovery
-        /// runs again, so the count returned is the one from the outer call.
+        /// runs again, at most twice, so the count returned is the one from the outer call.
         /// </summary>
         public int discoveryPaseo()
         {
@@ -110,7 +110,7 @@ namespace Tester
                 // Fewer than 7 devices is taken to mean the controller is not yet repeating to the
                 // fixtures. If discovery returns devices but fills none into the list, index 0
                 // throws here.
-                if (myListOfDevices.Count < 7 && myListOfDevices[0].isController()) {
+                if (myListOfDevices.Count < 7 && myListOfDevices[0].isController() && discoveryTry < 2) {
                     state = 2;
                     Console.WriteLine("Setting Controller in DMX/RDM Repeater");
                     setTextFromForm("Setting Controller in DMX/RDM Repeater");
@@ -142,10 +142,12 @@ namespace Tester
                         Console.WriteLine("Identify Disattivato");
                     }
                     // The port is closed before the recursive discovery so that it starts from a
-                    // fresh connection. Recursion stops only once the controller stops appearing
-                    // or 7 or more devices are found.
+                    // fresh connection. Recursion stops once the controller stops appearing, 7 or
+                    // more devices are found or discoveryTry reaches 2; it is 0 again afterwards.
                     myThread.closeComunication();
+                    discoveryTry++;
                     discoveryPaseo();
+                    discoveryTry = 0;
                 }
             }
             return totalDeviceCount;

@@ -88,6 +88,23 @@ public class FixtureRunTests
         Assert.Equal("Wrong Addressing ", tester.checkIfAddressingIsCorrect());
     }
 
+    // With every fixture unplugged, the controller is put into repeater mode twice at most.
+    [Fact]
+    public void DiscoveryEndsWhenTheFixturesStayUnplugged()
+    {
+        Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", "63");
+        ThreadManagement thread = new ThreadManagement();
+        PaseoPixelTester tester = new PaseoPixelTester(thread, new Form1(), 1);
+        Task<int> discovery = Task.Run(() => tester.discoveryPaseo());
+        bool ended = discovery.Wait(TimeSpan.FromSeconds(90));
+        tester.setStopThread(true);
+        discovery.Wait();
+        Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", null);
+        thread.closeComunication();
+        Assert.True(ended);
+        Assert.Equal(1, discovery.Result);
+    }
+
     [Fact]
     public void StopEndsTheRun()
     {
