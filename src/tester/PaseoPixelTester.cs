@@ -259,9 +259,8 @@ namespace Tester
         }
 
         /// <summary>
-        /// Returns true when at least one fixture was flashed. Because of short-circuiting, once
-        /// one device returns true the later devices are skipped, so only the first eligible
-        /// fixture is flashed. Controllers and IDs containing "FFFF0000" are never flashed.
+        /// Returns true when at least one fixture was flashed. Every eligible fixture is flashed;
+        /// controllers and IDs containing "FFFF0000" are never flashed.
         /// </summary>
         private bool updateMyDevice(List<Dispositivo> myListOfDevices)
         {
@@ -269,7 +268,7 @@ namespace Tester
             for(int i = 0; i < myListOfDevices.Count; i++)
             {
 
-                firmwareUpdate = firmwareUpdate || !myListOfDevices[i].isController() && !myListOfDevices[i].getDeviceID().Contains("FFFF0000") && flashMyDevice(i);
+                firmwareUpdate = !myListOfDevices[i].isController() && !myListOfDevices[i].getDeviceID().Contains("FFFF0000") && flashMyDevice(i) || firmwareUpdate;
             }
             Console.WriteLine(firmwareUpdate);
             return firmwareUpdate;
@@ -283,8 +282,7 @@ namespace Tester
         bool flashMyDevice(int index)
         {
             myListOfPage = getMyListOfPages();
-            Flash(index, myListOfPage);
-            return true;
+            return Flash(index, myListOfPage);
         }
 
         private List<IntelHexPage> getMyListOfPages() {
@@ -373,12 +371,13 @@ namespace Tester
         }
         /// <summary>
         /// Sends each page and moves on only when the device echoes the checksum back. breaktime
-        /// counts failures in a row and is never reset between calls; at 20 the flash is abandoned
+        /// counts failures in a row and starts at 0 on each call; at 20 the flash is abandoned
         /// and false is returned.
         /// </summary>
         private unsafe bool WriteFlash(byte *p, Stopwatch myStopWatch) {
             byte[] pvTosend = Enumerable.Repeat<byte>(0xFF, 69).ToArray<byte>();
             myStopWatch.Start();
+            breaktime = 0;
             for (int index = 0; index < myListOfPage.Count; )
             {
                 // Progress percent, for example page 50 of 200 gives 25.
@@ -497,9 +496,9 @@ namespace Tester
         /// <summary>
         /// Order matters: enter the bootloader, write flash, write EEPROM, then leave the
         /// bootloader. If either write fails, the device is left in the bootloader. Entering is
-        /// tried 7 times, 500 ms apart.
+        /// tried 7 times, 500 ms apart. Returns true only when both writes were taken.
         /// </summary>
-        private unsafe void Flash(int deviceNumber, List<IntelHexPage> myListOfPage)
+        private unsafe bool Flash(int deviceNumber, List<IntelHexPage> myListOfPage)
         {
             // Pins the device ID so the native RDM calls can take a pointer to it for the whole
             // sequence.
@@ -509,14 +508,14 @@ namespace Tester
                 Byte[] pvReceive_Data = new Byte[150];
                 if (myListOfPage == null)
                 {
-                    return;
+                    return false;
                 }
                 int i = 0;
                 while (SetDeviceInBootloader(p, true)!=0)
                 {
                     if(i > 5)
                     {
-                        return;
+                        return false;
                     }
                     Thread.Sleep(500);
                     i = i + 1;
@@ -531,8 +530,10 @@ namespace Tester
                         SetDeviceInBootloader(p, false);
                         myStopWatch.Stop();
                         Thread.Sleep(500);
+                        return true;
                     }
                 }
+                return false;
             }
         }
 

@@ -13,10 +13,10 @@ using Xunit;
 // The runs share one bus (the enttec stand-in in the process), so they go one after another.
 public class FixtureRunTests
 {
-    // P1 + P2: discovery, repeater mode, flashing of the first fixture, addressing, re-discovery and
+    // P1 + P2: discovery, repeater mode, flashing of every fixture, addressing, re-discovery and
     // the sequence check, as the window's Start runs them.
     [Fact]
-    public void FullRunFlashesTheFirstFixtureAndFindsTheAddressesInSequence()
+    public void FullRunFlashesEveryFixtureAndFindsTheAddressesInSequence()
     {
         string trace = Path.GetTempFileName();
         Environment.SetEnvironmentVariable("ENTTEC_TRACE", trace);
@@ -38,14 +38,41 @@ public class FixtureRunTests
         Assert.Equal(new[] { 41, 43, 45, 47, 49, 51 },
             lines.Where(l => l.Contains(" address ")).Select(l => int.Parse(l.Split(' ')[2])));
         string[] flashing = lines.Where(l => !l.Contains(" address ")).ToArray();
-        Assert.Equal(new[] {
-            "455300010001 bootloader on",
-            "455300010001 page 0000 64 bytes sum 8656",
-            "455300010001 page 0040 64 bytes sum 13384",
-            "455300010001 page 0080 64 bytes sum 15588",
-            "455300010001 eeprom 0000 8 bytes sum 612",
-            "455300010001 eeprom 0008 4 bytes sum 10",
-            "455300010001 bootloader off" }, flashing);
+        Assert.Equal(Enumerable.Range(1, 6).SelectMany(n => new[] {
+            "bootloader on",
+            "page 0000 64 bytes sum 8656",
+            "page 0040 64 bytes sum 13384",
+            "page 0080 64 bytes sum 15588",
+            "eeprom 0000 8 bytes sum 612",
+            "eeprom 0008 4 bytes sum 10",
+            "bootloader off" }.Select(step => "45530001000" + n + " " + step)), flashing);
+    }
+
+    // Fixture 1 is unplugged once in its bootloader, so its pages fail 20 times in a row; it is
+    // plugged back when fixture 2 enters its bootloader, and the fixtures after it are still flashed.
+    [Fact]
+    public void FlashingGoesOnAfterAFixtureFailsItsPages()
+    {
+        string trace = Path.GetTempFileName();
+        Environment.SetEnvironmentVariable("ENTTEC_TRACE", trace);
+        Form1 form = new Form1();
+        form.checkBoxFlashing.Checked = true;
+        form.textBoxPath.Text = Hex.Write(Hex.Firmware);
+        try
+        {
+            using (AnswerYes())
+            using (WhenTraced(trace, "455300010001 bootloader on", "1"))
+            using (WhenTraced(trace, "455300010002 bootloader on", "0"))
+                new PaseoPixelTester(new ThreadManagement(), form, 1).start(1);
+        }
+        finally
+        {
+            Environment.SetEnvironmentVariable("ENTTEC_TRACE", null);
+            Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", null);
+        }
+        string[] lines = File.ReadAllLines(trace);
+        Assert.DoesNotContain("455300010001 page 0080 64 bytes sum 15588", lines);
+        Assert.Contains("455300010006 page 0080 64 bytes sum 15588", lines);
     }
 
     // P1 discovery, and the fields Informations takes from DEVICE_INFO, also a 16-bit model ID.
