@@ -303,10 +303,11 @@ namespace Tester
                 _buffer[i] = min;
             }
 
-            // Send the last _buffer with _buffer[0] as 0
+            // Send the last _buffer with _buffer[0] as 0; the sending loop has ended, so it is sent
+            // here.
             NewData = true;
-            // The wait gives the sending loop time to put out the final all-minimum buffer before
-            // the port closes.
+            FTDI_SendData(_handle, SetDmxTxMode, _buffer, ref Status);
+            // The wait gives the final all-minimum frame time to go out before the port closes.
             System.Threading.Thread.Sleep(500);
             FTDI_ClosePort();
             FT_Close(_handle);
@@ -346,8 +347,8 @@ namespace Tester
                 return false;
             }
 
-            // status is the caller's value and is not updated by Write, which stores its result in
-            // the Status field.
+            // Write stores its result in the Status field, which is handed back to the caller.
+            status = Status;
             return status == FtStatus.FtOk;
         }
 
@@ -645,6 +646,8 @@ namespace Tester
 
             if (Status != FtStatus.FtOk)
             {
+                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr);
+                bytesRead = 0;
                 return Status;
             }
 

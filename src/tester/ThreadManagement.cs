@@ -125,8 +125,8 @@ namespace Tester
         }
 
         /// <summary>
-        /// This variant swallows access violations silently and skips its 10 ms sleep when one
-        /// occurs, so it can spin.
+        /// Like CommsFunc, access violations are logged and the loop goes on after its 10 ms
+        /// sleep.
         /// </summary>
         public void commsFunc()
         {
@@ -139,9 +139,10 @@ namespace Tester
                
                     Thread.Sleep(10);
                 }
-                catch (AccessViolationException)
+                catch (AccessViolationException ex)
                 {
-
+                    Console.WriteLine(" " + ex.ToString());
+                    Thread.Sleep(10);
                 }
             }
         }
