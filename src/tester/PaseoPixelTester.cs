@@ -76,7 +76,7 @@ namespace Tester
         /// <summary>
         /// Returns the number of devices found, or 0 when the thread has been stopped. When a
         /// controller is found among fewer than 7 devices it is put in repeater mode and discovery
-        /// runs again, so the count returned is the one from the outer call.
+        /// runs again, at most twice, so the count returned is the one from the outer call.
         /// </summary>
         public int discoveryPaseo()
         {
@@ -105,12 +105,12 @@ namespace Tester
                 setTextFromForm("Found " + totalDeviceCount.ToString() + " devices");
                
                 myThread.startThread();
-                state = 1; myInformation.get(myListOfDevices, totalDeviceCount, customLabel);
+                state = 1; myInformation.get(myListOfDevices, totalDeviceCount, ref customLabel);
 
                 // Fewer than 7 devices is taken to mean the controller is not yet repeating to the
                 // fixtures. If discovery returns devices but fills none into the list, index 0
                 // throws here.
-                if (myListOfDevices.Count < 7 && myListOfDevices[0].isController()) {
+                if (myListOfDevices.Count < 7 && myListOfDevices[0].isController() && discoveryTry < 2) {
                     state = 2;
                     Console.WriteLine("Setting Controller in DMX/RDM Repeater");
                     setTextFromForm("Setting Controller in DMX/RDM Repeater");
@@ -142,10 +142,12 @@ namespace Tester
                         Console.WriteLine("Identify Disattivato");
                     }
                     // The port is closed before the recursive discovery so that it starts from a
-                    // fresh connection. Recursion stops only once the controller stops appearing
-                    // or 7 or more devices are found.
+                    // fresh connection. Recursion stops once the controller stops appearing, 7 or
+                    // more devices are found or discoveryTry reaches 2; it is 0 again afterwards.
                     myThread.closeComunication();
+                    discoveryTry++;
                     discoveryPaseo();
+                    discoveryTry = 0;
                 }
             }
             return totalDeviceCount;
@@ -257,9 +259,8 @@ namespace Tester
         }
 
         /// <summary>
-        /// Returns true when at least one fixture was flashed. Because of short-circuiting, once
-        /// one device returns true the later devices are skipped, so only the first eligible
-        /// fixture is flashed. Controllers and IDs containing "FFFF0000" are never flashed.
+        /// Returns true when at least one fixture was flashed. Every eligible fixture is flashed;
+        /// controllers and IDs containing "FFFF0000" are never flashed.
         /// </summary>
         private bool updateMyDevice(List<Dispositivo> myListOfDevices)
         {
@@ -267,7 +268,7 @@ namespace Tester
             for(int i = 0; i < myListOfDevices.Count; i++)
             {
 
-                firmwareUpdate = firmwareUpdate || !myListOfDevices[i].isController() && !myListOfDevices[i].getDeviceID().Contains("FFFF0000") && flashMyDevice(i);
+                firmwareUpdate = !myListOfDevices[i].isController() && !myListOfDevices[i].getDeviceID().Contains("FFFF0000") && flashMyDevice(i) || firmwareUpdate;
             }
             Console.WriteLine(firmwareUpdate);
             return firmwareUpdate;
@@ -281,8 +282,7 @@ namespace Tester
         bool flashMyDevice(int index)
         {
             myListOfPage = getMyListOfPages();
-            Flash(index, myListOfPage);
-            return true;
+            return Flash(index, myListOfPage);
         }
 
         private List<IntelHexPage> getMyListOfPages() {
@@ -371,12 +371,13 @@ namespace Tester
         }
         /// <summary>
         /// Sends each page and moves on only when the device echoes the checksum back. breaktime
-        /// counts failures in a row and is never reset between calls; at 20 the flash is abandoned
+        /// counts failures in a row and starts at 0 on each call; at 20 the flash is abandoned
         /// and false is returned.
         /// </summary>
         private unsafe bool WriteFlash(byte *p, Stopwatch myStopWatch) {
             byte[] pvTosend = Enumerable.Repeat<byte>(0xFF, 69).ToArray<byte>();
             myStopWatch.Start();
+            breaktime = 0;
             for (int index = 0; index < myListOfPage.Count; )
             {
                 // Progress percent, for example page 50 of 200 gives 25.
@@ -495,9 +496,9 @@ namespace Tester
         /// <summary>
         /// Order matters: enter the bootloader, write flash, write EEPROM, then leave the
         /// bootloader. If either write fails, the device is left in the bootloader. Entering is
-        /// tried 7 times, 500 ms apart.
+        /// tried 7 times, 500 ms apart. Returns true only when both writes were taken.
         /// </summary>
-        private unsafe void Flash(int deviceNumber, List<IntelHexPage> myListOfPage)
+        private unsafe bool Flash(int deviceNumber, List<IntelHexPage> myListOfPage)
         {
             // Pins the device ID so the native RDM calls can take a pointer to it for the whole
             // sequence.
@@ -507,14 +508,14 @@ namespace Tester
                 Byte[] pvReceive_Data = new Byte[150];
                 if (myListOfPage == null)
                 {
-                    return;
+                    return false;
                 }
                 int i = 0;
                 while (SetDeviceInBootloader(p, true)!=0)
                 {
                     if(i > 5)
                     {
-                        return;
+                        return false;
                     }
                     Thread.Sleep(500);
                     i = i + 1;
@@ -529,8 +530,10 @@ namespace Tester
                         SetDeviceInBootloader(p, false);
                         myStopWatch.Stop();
                         Thread.Sleep(500);
+                        return true;
                     }
                 }
+                return false;
             }
         }
 

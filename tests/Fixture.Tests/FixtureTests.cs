@@ -2,7 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Threading;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using DMX_;
 using Tester;
@@ -11,10 +13,10 @@ using Xunit;
 // The runs share one bus (the enttec stand-in in the process), so they go one after another.
 public class FixtureRunTests
 {
-    // P1 + P2: discovery, repeater mode, flashing of the first fixture, addressing, re-discovery and
+    // P1 + P2: discovery, repeater mode, flashing of every fixture, addressing, re-discovery and
     // the sequence check, as the window's Start runs them.
     [Fact]
-    public void FullRunFlashesTheFirstFixtureAndFindsTheAddressesInSequence()
+    public void FullRunFlashesEveryFixtureAndFindsTheAddressesInSequence()
     {
         string trace = Path.GetTempFileName();
         Environment.SetEnvironmentVariable("ENTTEC_TRACE", trace);
@@ -36,17 +38,44 @@ public class FixtureRunTests
         Assert.Equal(new[] { 41, 43, 45, 47, 49, 51 },
             lines.Where(l => l.Contains(" address ")).Select(l => int.Parse(l.Split(' ')[2])));
         string[] flashing = lines.Where(l => !l.Contains(" address ")).ToArray();
-        Assert.Equal(new[] {
-            "455300010001 bootloader on",
-            "455300010001 page 0000 64 bytes sum 8656",
-            "455300010001 page 0040 64 bytes sum 13384",
-            "455300010001 page 0080 64 bytes sum 15588",
-            "455300010001 eeprom 0000 8 bytes sum 612",
-            "455300010001 eeprom 0008 4 bytes sum 10",
-            "455300010001 bootloader off" }, flashing);
+        Assert.Equal(Enumerable.Range(1, 6).SelectMany(n => new[] {
+            "bootloader on",
+            "page 0000 64 bytes sum 8656",
+            "page 0040 64 bytes sum 13384",
+            "page 0080 64 bytes sum 15588",
+            "eeprom 0000 8 bytes sum 612",
+            "eeprom 0008 4 bytes sum 10",
+            "bootloader off" }.Select(step => "45530001000" + n + " " + step)), flashing);
     }
 
-    // P1 discovery, and the fields Informations takes from DEVICE_INFO.
+    // Fixture 1 is unplugged once in its bootloader, so its pages fail 20 times in a row; it is
+    // plugged back when fixture 2 enters its bootloader, and the fixtures after it are still flashed.
+    [Fact]
+    public void FlashingGoesOnAfterAFixtureFailsItsPages()
+    {
+        string trace = Path.GetTempFileName();
+        Environment.SetEnvironmentVariable("ENTTEC_TRACE", trace);
+        Form1 form = new Form1();
+        form.checkBoxFlashing.Checked = true;
+        form.textBoxPath.Text = Hex.Write(Hex.Firmware);
+        try
+        {
+            using (AnswerYes())
+            using (WhenTraced(trace, "455300010001 bootloader on", "1"))
+            using (WhenTraced(trace, "455300010002 bootloader on", "0"))
+                new PaseoPixelTester(new ThreadManagement(), form, 1).start(1);
+        }
+        finally
+        {
+            Environment.SetEnvironmentVariable("ENTTEC_TRACE", null);
+            Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", null);
+        }
+        string[] lines = File.ReadAllLines(trace);
+        Assert.DoesNotContain("455300010001 page 0080 64 bytes sum 15588", lines);
+        Assert.Contains("455300010006 page 0080 64 bytes sum 15588", lines);
+    }
+
+    // P1 discovery, and the fields Informations takes from DEVICE_INFO, also a 16-bit model ID.
     [Fact]
     public void DiscoveryFindsControllerAndFixturesWithTheirDeviceInfo()
     {
@@ -54,9 +83,21 @@ public class FixtureRunTests
         PaseoPixelTester tester = new PaseoPixelTester(thread, new Form1(), 1);
         Assert.Equal(7, tester.discoveryPaseo());
 
+        string summary = "";
         List<Dispositivo> devices = new List<Dispositivo>();
-        new Informations().get(devices, 7, "");
-        thread.closeComunication();
+        new Informations().get(devices, 7, ref summary);
+        List<Dispositivo> again = new List<Dispositivo>();
+        try
+        {
+            SetModel(devices[6].getDevID(), 1024);
+            new Informations().get(again, 7, ref summary);
+        }
+        finally
+        {
+            SetModel(devices[6].getDevID(), 17);
+            thread.closeComunication();
+        }
+        Assert.Equal(1024, again[6].getDeviceModelID());
         Assert.Equal(new[] { 15, 17, 17, 17, 17, 17, 17 }, devices.Select(d => d.getDeviceModelID()));
         Assert.Equal(new[] { true, false, false, false, false, false, false }, devices.Select(d => d.isController()));
         Assert.Equal("455300010003", devices[3].getDeviceID());
@@ -74,6 +115,23 @@ public class FixtureRunTests
         Assert.Equal("Wrong Addressing ", tester.checkIfAddressingIsCorrect());
     }
 
+    // With every fixture unplugged, the controller is put into repeater mode twice at most.
+    [Fact]
+    public void DiscoveryEndsWhenTheFixturesStayUnplugged()
+    {
+        Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", "63");
+        ThreadManagement thread = new ThreadManagement();
+        PaseoPixelTester tester = new PaseoPixelTester(thread, new Form1(), 1);
+        Task<int> discovery = Task.Run(() => tester.discoveryPaseo());
+        bool ended = discovery.Wait(TimeSpan.FromSeconds(90));
+        tester.setStopThread(true);
+        discovery.Wait();
+        Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", null);
+        thread.closeComunication();
+        Assert.True(ended);
+        Assert.Equal(1, discovery.Result);
+    }
+
     [Fact]
     public void StopEndsTheRun()
     {
@@ -82,6 +140,32 @@ public class FixtureRunTests
         Assert.Equal("", tester.start(1));
         Assert.Equal(0, tester.discoveryPaseo());
         Assert.Equal("Thread Stopped", tester.checkIfAddressingIsCorrect());
+    }
+
+    // Sets ENTTEC_UNPLUGGED to mask once the trace has a line with text.
+    static IDisposable WhenTraced(string trace, string text, string mask)
+    {
+        CancellationTokenSource stop = new CancellationTokenSource();
+        new Thread(() =>
+        {
+            while (!stop.IsCancellationRequested && !File.ReadAllText(trace).Contains(text))
+                Thread.Sleep(20);
+            if (!stop.IsCancellationRequested)
+                Environment.SetEnvironmentVariable("ENTTEC_UNPLUGGED", mask);
+        }) { IsBackground = true }.Start();
+        return stop;
+    }
+
+    [DllImport("enttec.dll")]
+    static extern void RDMSet(byte[] uid, int pid, byte length, byte[] data, byte[] reply, ref uint size,
+        uint timeout, ushort subDevice, ref ushort type);
+
+    // The model-ID set, with a 16-bit ID.
+    static void SetModel(byte[] uid, int model)
+    {
+        uint size = 0;
+        ushort type = 0;
+        RDMSet(uid, 0xF0CA, 2, new[] { (byte)(model >> 8), (byte)model }, null, ref size, 200, 0, ref type);
     }
 
     // Presses Yes on the "Are all the Lamps On?" box the run shows on this thread.
@@ -142,6 +226,23 @@ public class FixtureRuleTests
         Assert.StartsWith("Dati non corretti", error.Message);
     }
 
+    // A record crossing from one 64-byte page into the next, and a 32-byte record.
+    [Fact]
+    public void HexFileTakesRecordsCrossingAPageAndLongRecords()
+    {
+        ManageHexFile file = new ManageHexFile(new PaseoPixelTester(null, null, 1));
+        List<IntelHexPage> pages = file.ReadFileHex(Hex.Write(new[] {
+            ":1000380038393A3B3C3D3E3F4041424344454647C0", ":00000001FF" }));
+        Assert.Equal(2, pages.Count);
+        Assert.Equal(Enumerable.Range(0x38, 16).Select(i => (byte)i), pages[0].GetData().Skip(0x38).Concat(pages[1].GetData().Take(8)));
+        Assert.Equal(0xFF, pages[1].GetData()[8]);
+
+        pages = file.ReadFileHex(Hex.Write(new[] {
+            ":20000000000102030405060708090A0B0C0D0E0F101112131415161718191A1B1C1D1E1FF0", ":00000001FF" }));
+        Assert.Equal(Enumerable.Range(0, 32).Select(i => (byte)i), pages[0].GetData().Take(32));
+        Assert.Equal(0xFF, pages[0].GetData()[32]);
+    }
+
     [Fact]
     public void OrderDevicesSortsByStartAddressKeepingEqualOnesInOrder()
     {
@@ -160,7 +261,7 @@ public class FixtureRuleTests
     [Fact]
     public void ModelTableMarksControllers()
     {
-        Assert.Equal(new[] { false, true, true, true, false, false },
+        Assert.Equal(new[] { false, true, true, false, false, false },
             new[] { 13, 14, 15, 16, 17, 99 }.Select(m =>
             {
                 Dispositivo d = new Dispositivo();
