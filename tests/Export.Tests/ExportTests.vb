@@ -3,7 +3,7 @@ Imports System.Net.Sockets
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
-' A1: Module1's own Sub main against the SQL Server stand-in (stubs/sqlserver/server.py).
+' Module1's own Sub main against the SQL Server stand-in (stubs/sqlserver/server.py).
 ' The export writes k:\edoka\jsonoutput.text below the working folder; under MONO_IOMAP=all
 ' that is k:/edoka/jsonoutput.text, so the test makes that folder and looks for the file.
 Public Class ExportTests

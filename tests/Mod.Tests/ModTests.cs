@@ -6,7 +6,7 @@ using Xunit;
 
 public class ModTests
 {
-    // M1: each Update binds backspace to Hulk and makes every actor laugh; Awake binds nothing.
+    // Each Update binds backspace to Hulk and makes every actor laugh; Awake binds nothing.
     [Fact]
     public void UpdateBindsBackspaceToHulkAndEveryActorLaughs()
     {

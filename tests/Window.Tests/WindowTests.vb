@@ -73,7 +73,8 @@ Friend Class PageRecorder : Inherits RealProxy
     End Function
 End Class
 
-' W1-W4 through Form1 as the program joins them (needs DISPLAY), and HTTP.Request's branches.
+' Sending, URL history, the server buttons and Button4 through Form1 as the program joins them
+' (needs DISPLAY), and HTTP.Request's branches.
 ' One class: the form tests share url.ini and run.bat beside Window.exe and must not overlap.
 Public Class WindowTests
     ' CodeBase, as Form1 uses: the runner loads a shadow copy of Window.exe.
@@ -103,7 +104,7 @@ Public Class WindowTests
     Public Sub EnterInUrlBoxSendsMethodAndBodyAndPutsTheReplyInThePage()
         Using srv As New Listener, f = Shown()
             PageRecorder.Attach(CType(Ctl(f, "wb1"), WebBrowser))
-            Ctl(f, "url_tb").Text = srv.Url & "w1"
+            Ctl(f, "url_tb").Text = srv.Url & "send"
             Ctl(f, "method_cb").Text = "POST"
             Ctl(f, "data_tb").Text = "{""n"":1}"
             GetType(Tester.Form1).GetMethod("url_tb_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).
@@ -122,14 +123,14 @@ Public Class WindowTests
             Using srv As New Listener
                 Using f = Shown()
                     Assert.True(File.Exists(Ini)) ' first start writes the designer's list
-                    Ctl(f, "url_tb").Text = srv.Url & "w2"
+                    Ctl(f, "url_tb").Text = srv.Url & "history"
                     CType(Ctl(f, "Button1"), Button).PerformClick()
                 End Using
                 Dim lines = File.ReadAllLines(Ini)
-                Assert.Equal({srv.Url & "w2", "http://localhost:3000"}, {lines(0), lines(1)})
+                Assert.Equal({srv.Url & "history", "http://localhost:3000"}, {lines(0), lines(1)})
                 Assert.Equal(5, lines.Length)
                 Using g = Shown()
-                    Assert.Equal(srv.Url & "w2", Ctl(g, "url_tb").Text)
+                    Assert.Equal(srv.Url & "history", Ctl(g, "url_tb").Text)
                 End Using
             End Using
         Finally

@@ -1,6 +1,6 @@
 Imports Tester
 
-' X: xHTML's selectors and helpers as public calls.
+' xHTML's selectors and helpers as public calls.
 Public Class XhtmlTests
     Private Const Doc As String = "<body><div id=""m"" class=""c""><p name=""n"">A</p><div>B</div></div>" &
         "<ul><li>x<ul><li>y</li></ul></li><li>z</li></ul><input type=""text"" value=""Hi""/></body>"
