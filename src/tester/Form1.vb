@@ -149,15 +149,15 @@ Public Class Form1
 	End Sub
 
 	Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
-		Dim b = False
+		Dim nodeRunning = False
 		' Any process named "node" counts as the server running.
 		For Each pr As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
 			If pr.ProcessName = "node" Then
-				b = True
+				nodeRunning = True
 			End If
 		Next
 
-		If b Then
+		If nodeRunning Then
 			lb1.Text = "Online"
 		Else
 			lb1.Text = "Offline"
