@@ -8,7 +8,7 @@ using Xunit;
 
 namespace Quiz.Tests
 {
-    /// <summary>One test per job (PLAN.md Q1-Q9), each from a shown FormMain.</summary>
+    /// <summary>One test per job, each from a shown FormMain.</summary>
     public class JobTests : IDisposable
     {
         readonly Ui ui = new Ui();
@@ -19,7 +19,7 @@ namespace Quiz.Tests
         static readonly string log = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\\error.txt";
 
         [Fact]
-        public void Q1_LoadByMenu_ListsQuestionsAndCounts()
+        public void LoadByMenu_ListsQuestionsAndCounts()
         {
             ui.Load(Ui.Data("quiz.xml"));
             Assert.Equal(new[] { "q001", "q002", "q003", "q004" }, ui.Column(2));
@@ -30,7 +30,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q1_BadFiles_ShowTheirDialogAndAreLogged()
+        public void BadFiles_ShowTheirDialogAndAreLogged()
         {
             long before = File.Exists(log) ? new FileInfo(log).Length : 0;
             ui.Load(Ui.Data("bad_schema.xml"));
@@ -51,7 +51,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q2_RunTest_ScoresTextAndChoiceBoxes()
+        public void RunTest_ScoresTextAndChoiceBoxes()
         {
             ui.Load(Ui.Auto);
             Assert.False(ui.Get<CheckBox>("checkBox_answerCheck").Checked);
@@ -82,7 +82,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q2_DescriptiveQuestion_SelfCheckThroughFormCheck()
+        public void DescriptiveQuestion_SelfCheckThroughFormCheck()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.Menu("Run_ToolStripMenuItem");
@@ -94,7 +94,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q2_RunWithEveryQuestionDeleted_EndsAtOnce()
+        public void RunWithEveryQuestionDeleted_EndsAtOnce()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.ListTab();
@@ -107,7 +107,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q3_Filter_KeepsMatchingRowsAndCancelKeepsAll()
+        public void Filter_KeepsMatchingRowsAndCancelKeepsAll()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.Answer(Ui.Set("textBox_kind", "数学", "キャンセル")).Menu("Find_ToolStripMenuItem1");
@@ -119,7 +119,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q4_Delete_RemovesSelectedRowsFromListAndXml()
+        public void Delete_RemovesSelectedRowsFromListAndXml()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.ListTab();
@@ -135,7 +135,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q5_SortByDate_ListAndXmlFollow()
+        public void SortByDate_ListAndXmlFollow()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.ListTab();
@@ -150,7 +150,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q5_SortWithoutIdsOrADate_KeepsEveryQuestion()
+        public void SortWithoutIdsOrADate_KeepsEveryQuestion()
         {
             string file = Path.Combine(dir, "noid.xml");
             File.WriteAllText(file, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Ui.Data("quiz.xml")), " id=\"q00.\"| date=\"2024-01-15\"", ""));
@@ -165,7 +165,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q6_DoubleClick_ShowsQuestionHintAnswerExplanation()
+        public void DoubleClick_ShowsQuestionHintAnswerExplanation()
         {
             ui.Load(Ui.Data("quiz.xml"));
             ui.ListTab();
@@ -179,7 +179,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q7_ExportQuestions_WritesAFileThatLoadsAgain()
+        public void ExportQuestions_WritesAFileThatLoadsAgain()
         {
             ui.Load(Ui.Data("quiz.xml"));
             string file = Path.Combine(dir, "out.xml");
@@ -190,7 +190,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q8_ExportResults_AppendsShiftJisBlocksInListOrder()
+        public void ExportResults_AppendsShiftJisBlocksInListOrder()
         {
             ui.Load(Ui.Auto);
             ui.Menu("Run_ToolStripMenuItem");
@@ -217,7 +217,7 @@ namespace Quiz.Tests
         }
 
         [Fact]
-        public void Q9_Version_ShowsProductAndVersion()
+        public void Version_ShowsProductAndVersion()
         {
             ui.Menu("Version_ToolStripMenuItem");
             Assert.Equal("tester のバージョン情報|バージョン 1.0.0.0\ntester", ui.Seen.Single());
