@@ -570,7 +570,7 @@ namespace tester
             // For question type 1 with self-checking on, the user picks the result in FormCheck.
             // The result is then read from testResultData, which setTestResult fills. The computed
             // score is ignored in this case.
-            if ((testCon.getQuestionType(qusCon) == 1) && (checkBox_answerCheck.Checked))
+            if ((testCon.getQuestionType(qusCon) == testControl.QUESTION_TYPE_DESCRIPTION) && (checkBox_answerCheck.Checked))
             {
                 List<string> selectList = new List<string>();
                 selectList.Add("○");

@@ -262,7 +262,7 @@ namespace tester
 				id++;
 			}
 
-			return 0;
+			return RETURN_OK;
 		}
 
 		public int answerAlignment(int id, string answer)
