@@ -663,9 +663,7 @@ namespace tester
                 case RETURN_NG:
                     MessageBox.Show("問題はすべて終了しました。", "テストの終了");
 
-                    object objectSender = new object();
-                    EventArgs eventArgs = new EventArgs();
-                    Quit_ToolStripMenuItem_Click(objectSender, eventArgs);
+                    Quit_ToolStripMenuItem_Click(new object(), new EventArgs());
 
                     this.Export_Result_ToolStripMenuItem1.Enabled = true;
                     break;
@@ -789,9 +787,7 @@ namespace tester
                 // not yet deleted valid.
                 for (int i =listView_qusItem.SelectedItems.Count-1 ; i >=0; i--)
                 {
-                    int tmp = listView_qusItem.SelectedItems[i].Index;
-
-                    removeQuestion(tmp);
+                    removeQuestion(listView_qusItem.SelectedItems[i].Index);
 
                 }
             }
