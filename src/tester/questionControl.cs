@@ -82,7 +82,7 @@ namespace tester
         /// </summary>
         private int xmlSchemaVerify(XmlDocument xml, ref string result)
         {
-            XmlNodeReader node = new XmlNodeReader(xml);
+            XmlNodeReader nodeReader = new XmlNodeReader(xml);
             // The callback accumulates into these fields, so they are reset before every run.
             this.gRet = RETURN_OK;
             this.try_result = "";
@@ -102,7 +102,7 @@ namespace tester
                 set.ValidationEventHandler += new System.Xml.Schema.ValidationEventHandler(validationCallBack);
 
                 // もう一つのリーダーを作る
-                XmlReader r = XmlReader.Create(node, set);
+                XmlReader r = XmlReader.Create(nodeReader, set);
 
                 // 無効なデータが存在しても止まらない
                 while (r.Read())
@@ -146,15 +146,15 @@ namespace tester
             XmlNodeList list = qusXml.SelectNodes(@"//info/answers/answerBoxes/box");
             foreach (XmlNode node in list)
             {
-                XmlElement isbn = (XmlElement)node;
+                XmlElement box = (XmlElement)node;
                 // GetAttribute returns "" for a missing attribute. Any box whose questionType is
                 // missing or not "choice" needs a non-empty length, and a "choice" box needs a
                 // non-empty val.
-                switch (isbn.GetAttribute("questionType"))
+                switch (box.GetAttribute("questionType"))
                 {
                     case "description":
                     default:
-                        if (isbn.GetAttribute("length") == "")
+                        if (box.GetAttribute("length") == "")
                         {
                             errorUtility.writeErrLog("<box questionType=\"description\">要素に length属性が設定されていません。" + node.OuterXml.ToString(), MethodInfo.GetCurrentMethod().Name);
                             result += "<box questionType=\"description\">要素に length属性が設定されていません。\r\n" + node.OuterXml.ToString() + "\r\n";
@@ -163,7 +163,7 @@ namespace tester
                         break;
 
                     case "choice":
-                        if (isbn.GetAttribute("val") == "")
+                        if (box.GetAttribute("val") == "")
                         {
                             errorUtility.writeErrLog("<box questionType=\"choice\">要素に val属性が設定されていません。" + node.OuterXml.ToString(), MethodInfo.GetCurrentMethod().Name);
                             result += "<box questionType=\"choice\">要素に val属性が設定されていません。\r\n" + node.OuterXml.ToString() + "\r\n";
