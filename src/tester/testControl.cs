@@ -281,13 +281,13 @@ namespace tester
 			foreach (answerBox ansBox in ansBoxList.GetRange(id, 1))
 			{
 				int count = 0;
-				foreach (string regex in ansBox.regexList)
+				foreach (string pattern in ansBox.regexList)
 				{
 					// Patterns are unanchored, and an invalid one throws here. Each matching
 					// pattern adds its percent, so several matches in one box add up, possibly
 					// past 100.
-					Regex regex1 = new Regex(regex);
-					if (regex1.IsMatch(ansBox.answer))
+					Regex regex = new Regex(pattern);
+					if (regex.IsMatch(ansBox.answer))
 					{
 						ret += ansBox.percentList[count];
 					}
