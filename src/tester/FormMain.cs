@@ -1134,10 +1134,10 @@ namespace tester
 
             // Each row maps to its position before sorting. The row itself is the key, so rows
             // with the same or no ID keep their own positions.
-            for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
+            for (int i = 0; i < listView_qusItem.Items.Count; i++)
             {
                 // ソート前の位置取得
-                dic[listView_qusItem.Items[index1]] = index1;
+                dic[listView_qusItem.Items[i]] = i;
 
             }
 
@@ -1158,11 +1158,11 @@ namespace tester
 
 
 
-            for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
+            for (int i = 0; i < listView_qusItem.Items.Count; i++)
             {
                 // ソート後の同じ行の位置取得
-                int index2 = 0;
-                if (false == dic.TryGetValue(listView_qusItem.Items[index1], out index2))
+                int indexBeforeSort = 0;
+                if (false == dic.TryGetValue(listView_qusItem.Items[i], out indexBeforeSort))
                 {
                     MessageBox.Show("ソートで予期せぬ異常が発生。データが不完全になっています。ツールを一旦終了させてください。");
                 }
@@ -1170,7 +1170,7 @@ namespace tester
                 {
                     // Appending in list-view order makes the document's info elements follow the
                     // sorted rows.
-                    xmlDoc.DocumentElement.AppendChild(cloneNodeList[index2]);
+                    xmlDoc.DocumentElement.AppendChild(cloneNodeList[indexBeforeSort]);
                 }
 
             }
@@ -1179,8 +1179,8 @@ namespace tester
             // entry i in the list refer to the same question.
             qusItemList.Clear();
             qusCon.getQuestionInformation(ref qusItemList);
-            for (int index1 = 0; index1 < qusItemList.Count; index1++)
-                qusItemList[index1].result = listView_qusItem.Items[index1].Text;
+            for (int i = 0; i < qusItemList.Count; i++)
+                qusItemList[i].result = listView_qusItem.Items[i].Text;
 
             // 解除防止
             listView_qusItem.ListViewItemSorter = null;
