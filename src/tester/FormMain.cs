@@ -866,14 +866,14 @@ namespace tester
         {
             if (listView_qusItem.SelectedItems.Count > 0)
             {
-                int tmp = listView_qusItem.SelectedItems[0].Index;
+                int index = listView_qusItem.SelectedItems[0].Index;
 
                 // Question accessors on testCon take 1-based numbers, so the list row is shifted
                 // by one.
-                string qustionStr = testCon.getCurrentQuestion(qusCon, tmp + 1);
-                string hintStr = testCon.getDesignateHint(qusCon, tmp + 1);
-                string answerStr = testCon.getDesignateAnswer(qusCon, tmp + 1);
-                string explanationStr = testCon.getDesignateExplanation(qusCon, tmp + 1);
+                string qustionStr = testCon.getCurrentQuestion(qusCon, index + 1);
+                string hintStr = testCon.getDesignateHint(qusCon, index + 1);
+                string answerStr = testCon.getDesignateAnswer(qusCon, index + 1);
+                string explanationStr = testCon.getDesignateExplanation(qusCon, index + 1);
 
                 qustionStr = qustionStr + "\r\n\r\n\r\n\r\n------------------------------------\r\nヒント\r\n------------------------------------\r\n" + hintStr
                     + "\r\n\r\n\r\n\r\n------------------------------------\r\n答え\r\n------------------------------------\r\n" + answerStr
