@@ -919,25 +919,25 @@ namespace tester
                 {
                     // 取得した設定値から削除対象を判定、削除
 
-                    string tmp = "";
+                    string pattern = "";
 
                     // 成績
                     if (resultList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in resultList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
                         // Entries are joined with "|" and used as a regular expression, so
                         // {"○","△"} becomes "○|△". IsMatch succeeds on a partial match, and an
                         // item is kept only if every non-empty condition list matches it.
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].result))
                         {
                             removeQuestion(i);
@@ -948,17 +948,17 @@ namespace tester
                     // 種別
                     if (kindList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in kindList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].kind))
                         {
                             removeQuestion(i);
@@ -969,17 +969,17 @@ namespace tester
                     // ID
                     if (idList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in idList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].id))
                         {
                             removeQuestion(i);
@@ -990,17 +990,17 @@ namespace tester
                     // 著者
                     if (authorList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in authorList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].author))
                         {
                             removeQuestion(i);
@@ -1011,17 +1011,17 @@ namespace tester
                     // タグ
                     if (tagList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in tagList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].tag))
                         {
                             removeQuestion(i);
