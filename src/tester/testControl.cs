@@ -314,7 +314,7 @@ namespace tester
 			int ret = RETURN_NG;
 
 			rightAnswer = "";
-			int colen = 0;
+			int lineCount = 0;
 			int sumPercent = 0;
 
 			if (checkID(id) == true)
@@ -325,7 +325,7 @@ namespace tester
 				for (int i = 0; i < ansBoxList[id].rightAnswerList.Count; i++)
 				{
 
-					if (colen < 3)
+					if (lineCount < 3)
 					{
 						if (ansBoxList[id].percentList[i] != 100)
 						{
@@ -334,14 +334,14 @@ namespace tester
 							if (sumPercent >= 100)
 							{
 								rightAnswer += "\r\n";
-								colen++;
+								lineCount++;
 								sumPercent = 0;
 							}
 						}
 						else
 						{
 							rightAnswer += ansBoxList[id].rightAnswerList[i] + "\r\n";
-							colen++;
+							lineCount++;
 							sumPercent = 0;
 						}
 					}
