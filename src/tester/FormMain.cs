@@ -570,7 +570,7 @@ namespace tester
             // For question type 1 with self-checking on, the user picks the result in FormCheck.
             // The result is then read from testResultData, which setTestResult fills. The computed
             // score is ignored in this case.
-            if ((testCon.getQuestionType(qusCon) == 1) && (checkBox_answerCheck.Checked))
+            if ((testCon.getQuestionType(qusCon) == testControl.QUESTION_TYPE_DESCRIPTION) && (checkBox_answerCheck.Checked))
             {
                 List<string> selectList = new List<string>();
                 selectList.Add("○");
@@ -663,9 +663,7 @@ namespace tester
                 case RETURN_NG:
                     MessageBox.Show("問題はすべて終了しました。", "テストの終了");
 
-                    object objectSender = new object();
-                    EventArgs eventArgs = new EventArgs();
-                    Quit_ToolStripMenuItem_Click(objectSender, eventArgs);
+                    Quit_ToolStripMenuItem_Click(new object(), new EventArgs());
 
                     this.Export_Result_ToolStripMenuItem1.Enabled = true;
                     break;
@@ -789,9 +787,7 @@ namespace tester
                 // not yet deleted valid.
                 for (int i =listView_qusItem.SelectedItems.Count-1 ; i >=0; i--)
                 {
-                    int tmp = listView_qusItem.SelectedItems[i].Index;
-
-                    removeQuestion(tmp);
+                    removeQuestion(listView_qusItem.SelectedItems[i].Index);
 
                 }
             }
@@ -870,14 +866,14 @@ namespace tester
         {
             if (listView_qusItem.SelectedItems.Count > 0)
             {
-                int tmp = listView_qusItem.SelectedItems[0].Index;
+                int index = listView_qusItem.SelectedItems[0].Index;
 
                 // Question accessors on testCon take 1-based numbers, so the list row is shifted
                 // by one.
-                string qustionStr = testCon.getCurrentQuestion(qusCon, tmp + 1);
-                string hintStr = testCon.getDesignateHint(qusCon, tmp + 1);
-                string answerStr = testCon.getDesignateAnswer(qusCon, tmp + 1);
-                string explanationStr = testCon.getDesignateExplanation(qusCon, tmp + 1);
+                string qustionStr = testCon.getCurrentQuestion(qusCon, index + 1);
+                string hintStr = testCon.getDesignateHint(qusCon, index + 1);
+                string answerStr = testCon.getDesignateAnswer(qusCon, index + 1);
+                string explanationStr = testCon.getDesignateExplanation(qusCon, index + 1);
 
                 qustionStr = qustionStr + "\r\n\r\n\r\n\r\n------------------------------------\r\nヒント\r\n------------------------------------\r\n" + hintStr
                     + "\r\n\r\n\r\n\r\n------------------------------------\r\n答え\r\n------------------------------------\r\n" + answerStr
@@ -923,25 +919,25 @@ namespace tester
                 {
                     // 取得した設定値から削除対象を判定、削除
 
-                    string tmp = "";
+                    string pattern = "";
 
                     // 成績
                     if (resultList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in resultList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
                         // Entries are joined with "|" and used as a regular expression, so
                         // {"○","△"} becomes "○|△". IsMatch succeeds on a partial match, and an
                         // item is kept only if every non-empty condition list matches it.
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].result))
                         {
                             removeQuestion(i);
@@ -952,17 +948,17 @@ namespace tester
                     // 種別
                     if (kindList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in kindList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].kind))
                         {
                             removeQuestion(i);
@@ -973,17 +969,17 @@ namespace tester
                     // ID
                     if (idList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in idList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].id))
                         {
                             removeQuestion(i);
@@ -994,17 +990,17 @@ namespace tester
                     // 著者
                     if (authorList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in authorList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].author))
                         {
                             removeQuestion(i);
@@ -1015,17 +1011,17 @@ namespace tester
                     // タグ
                     if (tagList.Count > 0)
                     {
-                        tmp = "";
+                        pattern = "";
                         foreach (string str in tagList)
                         {
-                            if ("" != tmp)
+                            if ("" != pattern)
                             {
-                                tmp = tmp + "|";
+                                pattern = pattern + "|";
                             }
-                            tmp = tmp + str;
+                            pattern = pattern + str;
                         }
 
-                        Regex regex = new Regex(tmp);
+                        Regex regex = new Regex(pattern);
                         if (false == regex.IsMatch(qusItemList[i].tag))
                         {
                             removeQuestion(i);
@@ -1138,10 +1134,10 @@ namespace tester
 
             // Each row maps to its position before sorting. The row itself is the key, so rows
             // with the same or no ID keep their own positions.
-            for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
+            for (int i = 0; i < listView_qusItem.Items.Count; i++)
             {
                 // ソート前の位置取得
-                dic[listView_qusItem.Items[index1]] = index1;
+                dic[listView_qusItem.Items[i]] = i;
 
             }
 
@@ -1162,11 +1158,11 @@ namespace tester
 
 
 
-            for (int index1 = 0; index1 < listView_qusItem.Items.Count; index1++)
+            for (int i = 0; i < listView_qusItem.Items.Count; i++)
             {
                 // ソート後の同じ行の位置取得
-                int index2 = 0;
-                if (false == dic.TryGetValue(listView_qusItem.Items[index1], out index2))
+                int indexBeforeSort = 0;
+                if (false == dic.TryGetValue(listView_qusItem.Items[i], out indexBeforeSort))
                 {
                     MessageBox.Show("ソートで予期せぬ異常が発生。データが不完全になっています。ツールを一旦終了させてください。");
                 }
@@ -1174,7 +1170,7 @@ namespace tester
                 {
                     // Appending in list-view order makes the document's info elements follow the
                     // sorted rows.
-                    xmlDoc.DocumentElement.AppendChild(cloneNodeList[index2]);
+                    xmlDoc.DocumentElement.AppendChild(cloneNodeList[indexBeforeSort]);
                 }
 
             }
@@ -1183,8 +1179,8 @@ namespace tester
             // entry i in the list refer to the same question.
             qusItemList.Clear();
             qusCon.getQuestionInformation(ref qusItemList);
-            for (int index1 = 0; index1 < qusItemList.Count; index1++)
-                qusItemList[index1].result = listView_qusItem.Items[index1].Text;
+            for (int i = 0; i < qusItemList.Count; i++)
+                qusItemList[i].result = listView_qusItem.Items[i].Text;
 
             // 解除防止
             listView_qusItem.ListViewItemSorter = null;

@@ -262,7 +262,7 @@ namespace tester
 				id++;
 			}
 
-			return 0;
+			return RETURN_OK;
 		}
 
 		public int answerAlignment(int id, string answer)
@@ -281,13 +281,13 @@ namespace tester
 			foreach (answerBox ansBox in ansBoxList.GetRange(id, 1))
 			{
 				int count = 0;
-				foreach (string regex in ansBox.regexList)
+				foreach (string pattern in ansBox.regexList)
 				{
 					// Patterns are unanchored, and an invalid one throws here. Each matching
 					// pattern adds its percent, so several matches in one box add up, possibly
 					// past 100.
-					Regex regex1 = new Regex(regex);
-					if (regex1.IsMatch(ansBox.answer))
+					Regex regex = new Regex(pattern);
+					if (regex.IsMatch(ansBox.answer))
 					{
 						ret += ansBox.percentList[count];
 					}
@@ -314,7 +314,7 @@ namespace tester
 			int ret = RETURN_NG;
 
 			rightAnswer = "";
-			int colen = 0;
+			int lineCount = 0;
 			int sumPercent = 0;
 
 			if (checkID(id) == true)
@@ -325,7 +325,7 @@ namespace tester
 				for (int i = 0; i < ansBoxList[id].rightAnswerList.Count; i++)
 				{
 
-					if (colen < 3)
+					if (lineCount < 3)
 					{
 						if (ansBoxList[id].percentList[i] != 100)
 						{
@@ -334,14 +334,14 @@ namespace tester
 							if (sumPercent >= 100)
 							{
 								rightAnswer += "\r\n";
-								colen++;
+								lineCount++;
 								sumPercent = 0;
 							}
 						}
 						else
 						{
 							rightAnswer += ansBoxList[id].rightAnswerList[i] + "\r\n";
-							colen++;
+							lineCount++;
 							sumPercent = 0;
 						}
 					}
