@@ -66,7 +66,7 @@ namespace DMX_
         {
             // PID 0xFFDF is sent with the caller's length. The result is the response type, not a
             // device status byte.
-            return SetGeneralRdMfunctions(p, response, data, 0xFFDF, lenght);
+            return SetGeneralRdMfunctions(p, response, data, Definitions.FensazoBootRequest, lenght);
         
         }
         //end region for Eral Data
@@ -106,7 +106,7 @@ namespace DMX_
             data[0] = 0x01;
             // The two-byte data array is passed with a length of 0x01 and PID 32, so only its
             // first byte is sent.
-            return GetGeneralRdMfunctions(p, response, data, 32, 0x01, responseLen);
+            return GetGeneralRdMfunctions(p, response, data, Constants.QueuedMessage, 0x01, responseLen);
 
         }
         #endregion //Early acess
@@ -271,7 +271,7 @@ namespace DMX_
             ushort responseType = 0;
             // Every getter below passes a reply buffer that must hold at least max_size (150)
             // bytes. The native call may write up to that many.
-            RDMGet(p, 0x80, 0, null, Response_Device_Model, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DeviceModelDescription, 0, null, Response_Device_Model, &max_size, 200, 0, &responseType);
             return responseType;
         }
        
@@ -281,28 +281,28 @@ namespace DMX_
 
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x60, 0, null, Response_Device_Info, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DeviceInfo, 0, null, Response_Device_Info, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getSoftwareVersionLabel(byte* p, byte[] Response_Software_Version)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0xC0, 0, null, Response_Software_Version, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.SoftwareVersionLabel, 0, null, Response_Software_Version, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getDeviceHours(byte* p, byte[] Response_Device_Hours)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x400, 0, null, Response_Device_Hours, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DeviceHours, 0, null, Response_Device_Hours, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getLampHours(byte* p, byte[] Response_Lamp_Hours)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x401, 0, null, Response_Lamp_Hours, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.LampHours, 0, null, Response_Lamp_Hours, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getLampStrikes(byte* p, byte[] Response_Lamp_Strikes)
@@ -310,7 +310,7 @@ namespace DMX_
 
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x402, 0, null, Response_Lamp_Strikes, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.LampStrikes, 0, null, Response_Lamp_Strikes, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -320,14 +320,14 @@ namespace DMX_
 
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x403, 0, null, Response_Lamp_State, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.LampState, 0, null, Response_Lamp_State, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getPowerCicles(byte* p, byte[] Response_Power_Cicle)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x405, 0, null, Response_Power_Cicle, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DevicePowerCycles, 0, null, Response_Power_Cicle, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -335,7 +335,7 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x603, 0, null, Response_Real_Time_Clock, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.RealTimeClock, 0, null, Response_Real_Time_Clock, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -344,7 +344,7 @@ namespace DMX_
 
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0xC2, 0, null, Response_Boot_Software_Version, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.BootSoftwareVersionLabel, 0, null, Response_Boot_Software_Version, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -352,21 +352,21 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x404, 0, null, Response_Lamp_On_Mode, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.LampOnMode, 0, null, Response_Lamp_On_Mode, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getDeviceLabel(byte* p, byte[] Response_Device_Label)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x82, 0, null, Response_Device_Label, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DeviceLabel, 0, null, Response_Device_Label, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getManufacturerLabel(byte* p, byte[] Response_Manufacturer_Label)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x81, 0, null, Response_Manufacturer_Label, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.ManufacturerLabel, 0, null, Response_Manufacturer_Label, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -375,7 +375,7 @@ namespace DMX_
 
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x1000, 0, null, ResponseIdentify, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.IdentifyDevice, 0, null, ResponseIdentify, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -384,7 +384,7 @@ namespace DMX_
             uint max_size = 150;
             ushort responseType = 0;
             // This GET carries no parameter data.
-            RDMGet(p, 0xE0, 0x00, null, Response, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DmxPersonality, 0x00, null, Response, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getDMXpersonalityDescription(byte* p, byte[] Response, int j)
@@ -398,7 +398,7 @@ namespace DMX_
 
             // The personality index is cast to a byte, so j must be 0..255. That one byte is the
             // whole parameter data.
-            RDMGet(p, 0xE1, 0x01, PersonalityDescriptionNumber, Response, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.DmxPersonalityDescription, 0x01, PersonalityDescriptionNumber, Response, &max_size, 200, 0, &responseType);
             return responseType;
         }
         #endregion //GET RDM functions
@@ -408,7 +408,7 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMSet(p, 0x1000, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
+            RDMSet(p, Constants.IdentifyDevice, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -422,7 +422,7 @@ namespace DMX_
         public unsafe int setStartAddress(byte* p, byte[] Response_Data, byte[] Send_Data)
         {
             Console.WriteLine("Set Device StartAddress");
-            return SetGeneralRdMfunctions(p, Response_Data, Send_Data, 0xf0);
+            return SetGeneralRdMfunctions(p, Response_Data, Send_Data, Constants.DmxStartAddress);
         }
         /// <summary>
         /// Overload for standard sets: always passes a data length of 2 (the start address, its
@@ -442,7 +442,7 @@ namespace DMX_
             ushort responseType = 0;
             // Label writes always pass 0x20 (32) bytes, so Send_Device_Label must hold at least 32
             // bytes.
-            RDMSet(p, 0x82, 0x20, Send_Device_Label, Response_Data, &max_size, 200, 0, &responseType);
+            RDMSet(p, Constants.DeviceLabel, 0x20, Send_Device_Label, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -459,7 +459,7 @@ namespace DMX_
             uint max_size = 150;
             ushort responseType = 0;
             // Sends the one-byte personality number from Send_Data[0].
-            RDMSet(p, 0xE0, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
+            RDMSet(p, Constants.DmxPersonality, 1, Send_Data, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -470,21 +470,21 @@ namespace DMX_
             ushort responseType = 0;
             // Response_Len is the caller's reply capacity. One byte of Data is sent, used as the
             // sensor index.
-            RDMGet(p, 0x201, 1, Data, Resp, &Response_Len, 200, 0, &responseType);
+            RDMGet(p, Constants.SensorValue, 1, Data, Resp, &Response_Len, 200, 0, &responseType);
             return responseType;
         }
         public unsafe int getSupportedParameters(byte* p, byte[] Response)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x50, 0x00, null, Response, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.SupportedParameters, 0x00, null, Response, &max_size, 200, 0, &responseType);
             return responseType;
         }
         public unsafe uint getParameterDescritpion(byte* p, byte[] Resp, byte[] Data)
         {
             uint max_size = 150;
             ushort responseType = 0;
-            RDMGet(p, 0x51, 0x02, Data, Resp, &max_size, 200, 0, &responseType);
+            RDMGet(p, Constants.ParameterDescription, 0x02, Data, Resp, &max_size, 200, 0, &responseType);
             // Returns the reply length reported by the native call, not the response type.
             return max_size;
 
