@@ -375,8 +375,7 @@ namespace DMX_
         /// </summary>
         public void addParameters()
         {
-            Parameters tmp = new Parameters();
-            this.listOfParameters.Add(tmp);
+            this.listOfParameters.Add(new Parameters());
         }
 
         public int getNumberOfParameters()

@@ -169,7 +169,7 @@ namespace DMX_
             ushort responseType = 10;
 
             RDMSet(p, rdMcode, lenght, data, response, &maxsize, 100, 0, &responseType);
-            return (int)responseType;
+            return responseType;
         }
         #endregion //rdm generic
 
