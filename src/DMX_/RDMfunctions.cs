@@ -213,10 +213,10 @@ namespace DMX_
         {
             uint max_size = 150;
             ushort responseType = 0;
-            byte[] send2 = new byte[1];
-            send2[0] = modelID;
+            byte[] send = new byte[1];
+            send[0] = modelID;
             // One data byte with a null reply buffer, so only the response type is reported.
-            RDMfunctions.RDMSet(dev, 0xF0CA, 1, send2, null, &max_size, 200, 0, &responseType);
+            RDMfunctions.RDMSet(dev, 0xF0CA, 1, send, null, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
@@ -442,7 +442,7 @@ namespace DMX_
             ushort responseType = 0;
             // Label writes always pass 0x20 (32) bytes, so Send_Device_Label must hold at least 32
             // bytes.
-            RDMSet(p, Constants.DeviceLabel, 0x20, Send_Device_Label, Response_Data, &max_size, 200, 0, &responseType);
+            RDMSet(p, Constants.DeviceLabel, Definitions.RDM_MAX_STRING_LENGTH, Send_Device_Label, Response_Data, &max_size, 200, 0, &responseType);
             return responseType;
         }
 
