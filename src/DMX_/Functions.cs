@@ -173,19 +173,19 @@ namespace DMX_
             String lampMode = "";
             switch (i)
             {
-                case 0:
+                case Definitions.E120_LAMP_ON_MODE_OFF:
                     lampMode = "Off";
                     break;
 
-                case 1:
+                case Definitions.E120_LAMP_ON_MODE_DMX:
                     lampMode = "DMX";
                     break;
 
-                case 2:
+                case Definitions.E120_LAMP_ON_MODE_ON:
                     lampMode = "On";
                     break;
 
-                case 3:
+                case Definitions.E120_LAMP_ON_MODE_AFTER_CAL:
                     lampMode = "After Calibration";
                     break;
                 
@@ -205,39 +205,39 @@ namespace DMX_
 
             switch (i)
             {
-                case 0:
+                case Definitions.E120_DS_NOT_DEFINED:
                     data_Type = "Not Defined";
                     break;
 
-                case 1:
+                case Definitions.E120_DS_BIT_FIELD:
                     data_Type = "Bit Packed";
                     break;
 
-                case 2:
+                case Definitions.E120_DS_ASCII:
                     data_Type = "String";
                     break;
 
-                case 3:
+                case Definitions.E120_DS_UNSIGNED_BYTE:
                     data_Type = "Array of Unsigned Bytes";
                     break;
 
-                case 4:
+                case Definitions.E120_DS_SIGNED_BYTE:
                     data_Type = "Array of Signed Bytes";
                     break;
 
-                case 5:
+                case Definitions.E120_DS_UNSIGNED_WORD:
                     data_Type = "Array of Unsigned 16-bit Words";
                     break;
 
-                case 6:
+                case Definitions.E120_DS_SIGNED_WORD:
                     data_Type = "Array of Signed 16-bit Words";
                     break;
 
-                case 7:
+                case Definitions.E120_DS_UNSIGNED_DWORD:
                     data_Type = "Array of Unsigned 32-bit Words";
                     break;
 
-                case 8:
+                case Definitions.E120_DS_SIGNED_DWORD:
                     data_Type = "Array of Signed 32-bit Words";
                     break;
 
@@ -255,119 +255,119 @@ namespace DMX_
 
             switch (i)
             {
-                case 0:
+                case Definitions.E120_UNITS_NONE:
                     unit = "None";
                     break;
 
-                case 1:
+                case Definitions.E120_UNITS_CENTIGRADE:
                     unit = "Centigrade";
                     break;
 
-                case 2:
+                case Definitions.E120_UNITS_VOLTS_DC:
                     unit = "Volts DC";
                     break;
 
-                case 3:
+                case Definitions.E120_UNITS_VOLTS_AC_PEAK:
                     unit = "Volts AC Peak";
                     break;
 
-                case 4:
+                case Definitions.E120_UNITS_VOLTS_AC_RMS:
                     unit = "Volts AC RMS";
                     break;
 
-                case 5:
+                case Definitions.E120_UNITS_AMPERE_DC:
                     unit = "Ampere DC";
                     break;
 
-                case 6:
+                case Definitions.E120_UNITS_AMPERE_AC_PEAK:
                     unit = "Ampere AC Peak";
                     break;
 
-                case 7:
+                case Definitions.E120_UNITS_AMPERE_AC_RMS:
                     unit = "Ampere AC RMS";
                     break;
 
-                case 8:
+                case Definitions.E120_UNITS_HERTZ:
                     unit = "Hertz";
                     break;
 
-                case 9:
+                case Definitions.E120_UNITS_OHM:
                     unit = "Ohm";
                     break;
 
-                case 10:
+                case Definitions.E120_UNITS_WATT:
                     unit = "Watt";
                     break;
 
-                case 11:
+                case Definitions.E120_UNITS_KILOGRAM:
                     unit = "Kilogram";
                     break;
 
-                case 12:
+                case Definitions.E120_UNITS_METERS:
                     unit = "Meters";
                     break;
 
-                case 13:
+                case Definitions.E120_UNITS_METERS_SQUARED:
                     unit = "Meters Squared";
                     break;
 
-                case 14:
+                case Definitions.E120_UNITS_METERS_CUBED:
                     unit = "Meters Cubed";
                     break;
 
-                case 15:
+                case Definitions.E120_UNITS_KILOGRAMMES_PER_METER_CUBED:
                     unit = "Kilogram per Meter Cubed";
                     break;
 
-                case 16:
+                case Definitions.E120_UNITS_METERS_PER_SECOND:
                     unit = "Meters Per Second";
                     break;
 
-                case 17:
+                case Definitions.E120_UNITS_METERS_PER_SECOND_SQUARED:
                     unit = "Meters Per Second Squared";
                     break;
 
-                case 18:
+                case Definitions.E120_UNITS_NEWTON:
                     unit = "Newton";
                     break;
 
-                case 19:
+                case Definitions.E120_UNITS_JOULE:
                     unit = "Joule";
                     break;
 
-                case 20:
+                case Definitions.E120_UNITS_PASCAL:
                     unit = "Pascal";
                     break;
 
-                case 21:
+                case Definitions.E120_UNITS_SECOND:
                     unit = "Second";
                     break;
 
-                case 22:
+                case Definitions.E120_UNITS_DEGREE:
                     unit = "Degree";
                     break;
 
-                case 23:
+                case Definitions.E120_UNITS_STERADIAN:
                     unit = "Steradian";
                     break;
 
-                case 24:
+                case Definitions.E120_UNITS_CANDELA:
                     unit = "Candela";
                     break;
 
-                case 25:
+                case Definitions.E120_UNITS_LUMEN:
                     unit = "Lumen";
                     break;
 
-                case 26:
+                case Definitions.E120_UNITS_LUX:
                     unit = "Lux";
                     break;
 
-                case 27:
+                case Definitions.E120_UNITS_IRE:
                     unit = "Ire";
                     break;
 
-                case 28:
+                case Definitions.E120_UNITS_BYTE:
                     unit = "Byte";
                     break;
 
@@ -384,47 +384,47 @@ namespace DMX_
 
             switch (response)
             {
-                case (0):
+                case Definitions.E120_NR_UNKNOWN_PID:
                     MessageBox.Show("The responder cannot comply with request because the message is not implemented in responder.");
                     break;
 
-                case (1):
+                case Definitions.E120_NR_FORMAT_ERROR:
                     MessageBox.Show("The responder cannot interpret request as controller data was not formatted correctly.");
                     break;
 
-                case (2):
+                case Definitions.E120_NR_HARDWARE_FAULT:
                     MessageBox.Show("The responder cannot comply due to an internal hardware fault.");
                     break;
 
-                case (3):
+                case Definitions.E120_NR_PROXY_REJECT:
                     MessageBox.Show("Proxy is not the RDM line master and cannot comply with message.");
                     break;
 
-                case (4):
+                case Definitions.E120_NR_WRITE_PROTECT:
                     MessageBox.Show("SET Command normally allowed but being blocked currently.");
                     break;
 
-                case (5):
+                case Definitions.E120_NR_UNSUPPORTED_COMMAND_CLASS:
                     MessageBox.Show("Not valid for Command Class attempted. May be used where GET allowed but SET is not supported.");
                     break;
 
-                case (6):
+                case Definitions.E120_NR_DATA_OUT_OF_RANGE:
                     MessageBox.Show("Value for given Parameter out of allowable range or not supported.");
                     break;
 
-                case (7):
+                case Definitions.E120_NR_BUFFER_FULL:
                     MessageBox.Show("Buffer or Queue space currently has no free space to store data.");
                     break;
 
-                case (8):
+                case Definitions.E120_NR_PACKET_SIZE_UNSUPPORTED:
                     MessageBox.Show("Incoming message exceeds buffer capacity.");
                     break;
 
-                case (9):
+                case Definitions.E120_NR_SUB_DEVICE_OUT_OF_RANGE:
                     MessageBox.Show("Sub-Device is out of range or unknown.");
                     break;
 
-                case (10):
+                case Definitions.E120_NR_PROXY_BUFFER_FULL:
                     MessageBox.Show("The proxy buffer is full and can not store any more Queued Message or Status Message responses.");
                     break;
 
