@@ -13,7 +13,7 @@ using Xunit;
 // The runs share one bus (the enttec stand-in in the process), so they go one after another.
 public class FixtureRunTests
 {
-    // P1 + P2: discovery, repeater mode, flashing of every fixture, addressing, re-discovery and
+    // Discovery, repeater mode, flashing of every fixture, addressing, re-discovery and
     // the sequence check, as the window's Start runs them.
     [Fact]
     public void FullRunFlashesEveryFixtureAndFindsTheAddressesInSequence()
@@ -75,7 +75,7 @@ public class FixtureRunTests
         Assert.Contains("455300010006 page 0080 64 bytes sum 15588", lines);
     }
 
-    // P1 discovery, and the fields Informations takes from DEVICE_INFO, also a 16-bit model ID.
+    // Discovery, and the fields Informations takes from DEVICE_INFO, also a 16-bit model ID.
     [Fact]
     public void DiscoveryFindsControllerAndFixturesWithTheirDeviceInfo()
     {
