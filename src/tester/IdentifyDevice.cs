@@ -27,7 +27,7 @@ namespace Tester
                         PayLoad[0] = (byte)identifyValue;
                         // A return value of 2 is treated as a NACK, so the device's stored
                         // identify state is left unchanged.
-                        if ((myRDMfunctions.setIdentifyDevice(DestDevIDPtr, ResponseIdentify, PayLoad)) != 2)
+                        if ((myRDMfunctions.setIdentifyDevice(DestDevIDPtr, ResponseIdentify, PayLoad)) != Constants.ResponseTypeNackReason)
                         {
                             myRDMfunctions.getIdentifyDevice(DestDevIDPtr, ResponseIdentify);
                             myListOfDevices[i].setIdentify(ResponseIdentify);
@@ -98,7 +98,7 @@ namespace Tester
             fixed (byte* destDevIDptr = myListOfDevices[indexDevices].getDevID())
             {
                 PayLoad[0] = (byte)identifyValue;
-                if ((myRDMfunctions.setIdentifyDevice(destDevIDptr, ResponseIdentify, PayLoad)) != 2)
+                if ((myRDMfunctions.setIdentifyDevice(destDevIDptr, ResponseIdentify, PayLoad)) != Constants.ResponseTypeNackReason)
                 {
                     myRDMfunctions.getIdentifyDevice(destDevIDptr, ResponseIdentify);
                     myListOfDevices[indexDevices].setIdentify(ResponseIdentify);

@@ -120,7 +120,7 @@ namespace Tester
                     }
                     // Personality 9 is the value sent to put the controller in DMX/RDM repeater
                     // mode.
-                    pvSend_Data[0] = 9;
+                    pvSend_Data[0] = Constants.dmxRepeater;
                     myPersonality.set(myListOfDevices[0].getDevID(), pvSend_Data);
                     // Gives the controller time to switch personality before the next identify
                     // commands.
@@ -222,11 +222,11 @@ namespace Tester
                 // Both branches send personality 11, so the test type does not change this value.
                 if(discriminatorTest == 1)
                 {
-                    pvSend_Data[0] = ((byte)11);
+                    pvSend_Data[0] = Constants.addressing;
                 }
                 else
                 {
-                    pvSend_Data[0] = ((byte)11);
+                    pvSend_Data[0] = Constants.addressing;
                 }
                 for (int i = 0; i < myListOfDevices.Count; i++)
                 {
@@ -236,9 +236,7 @@ namespace Tester
                         Thread.Sleep(500);
                         // Start address 39 is given to the controller; a result other than 2 earns
                         // an extra 1 s wait before going on.
-                        int setAddress = myDeviceState.setDMXaddress(myListOfDevices, i, 39);
-
-                        if (setAddress!=2)
+                        if (myDeviceState.setDMXaddress(myListOfDevices, i, 39) != Constants.ResponseTypeNackReason)
                         {
                             Thread.Sleep(1000);
                         }
@@ -405,7 +403,7 @@ namespace Tester
                 pageStopWatch.Start();
                 int contatore = 0;
               
-                if (myRdmFunctions.SendPage(p, pvReceive_Data, pvTosend, (byte)pvTosend.Length) == 2)
+                if (myRdmFunctions.SendPage(p, pvReceive_Data, pvTosend, (byte)pvTosend.Length) == Constants.ResponseTypeNackReason)
                 {
                     Console.WriteLine("Couldn't send Page: " + index.ToString());
                     Console.WriteLine("Error " + pvReceive_Data[1].ToString());
@@ -511,7 +509,7 @@ namespace Tester
                     return false;
                 }
                 int i = 0;
-                while (SetDeviceInBootloader(p, true)!=0)
+                while (SetDeviceInBootloader(p, true) != Constants.ResponseTypeAck)
                 {
                     if(i > 5)
                     {
