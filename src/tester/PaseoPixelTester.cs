@@ -51,13 +51,13 @@ namespace Tester
         private byte discoveryTry;
         private int addressSkip;
 
-        public PaseoPixelTester(ThreadManagement myThread, Form1 myMainForm, int index)
+        public PaseoPixelTester(ThreadManagement myThread, Form1 myMainForm, int testType)
         {
             this.myMainForm = myMainForm;
             this.myThread = myThread;
             // Expected gap between consecutive DMX start addresses in checkIfAddressingIsCorrect:
-            // 8 for index 2, 2 for any other index.
-            if(index == 2)
+            // 8 for test type 2, 2 for any other test type.
+            if(testType == 2)
             {
                 addressSkip = 8;
             }
@@ -286,8 +286,7 @@ namespace Tester
         private List<IntelHexPage> getMyListOfPages() {
             myListOfPage = new List<IntelHexPage>();
             ManageHexFile myHexFile = new ManageHexFile(this);
-            string url2 = myMainForm.textBoxPath.Text;
-            myListOfPage = (myHexFile.ReadFileHex(url2));
+            myListOfPage = (myHexFile.ReadFileHex(myMainForm.textBoxPath.Text));
             return myListOfPage;
         }
        
@@ -379,8 +378,8 @@ namespace Tester
             for (int index = 0; index < myListOfPage.Count; )
             {
                 // Progress percent, for example page 50 of 200 gives 25.
-                int x = index * 100 / myListOfPage.Count;
-                setTextFromForm("Flashing at " + x.ToString() + " %");
+                int percent = index * 100 / myListOfPage.Count;
+                setTextFromForm("Flashing at " + percent.ToString() + " %");
                 
                 if (breaktime >= 20)
                 {
