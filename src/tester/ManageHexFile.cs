@@ -11,17 +11,17 @@ namespace Tester
         private string[] intelHexFile;
         private List<IntelHexPage> myListOfHexLines;
         private readonly byte[] extendedOffset = new byte[2];
-        PaseoPixelTester myMainForm;
+        PaseoPixelTester myTester;
         List<IntelHexPage> myListOfEEdata;
-        public ManageHexFile(PaseoPixelTester myMainForm)
+        public ManageHexFile(PaseoPixelTester myTester)
         {
-            this.myMainForm = myMainForm;
+            this.myTester = myTester;
             myListOfEEdata = new List<IntelHexPage>();
         }
 
         /// <summary>
         /// Builds enough 64-byte pages to cover the highest 16-bit address, places every data line
-        /// into them, and passes collected EEPROM records to the main form.
+        /// into them, and passes collected EEPROM records to the tester.
         /// </summary>
         public List<IntelHexPage> CreatePages(List<IntelHexPage> myFirstList)
         {
@@ -31,7 +31,7 @@ namespace Tester
             createNpages(myListOfPages, numberOfPages);
 
             insertDataInsidePage(myListOfPages, myFirstList);
-            myMainForm.SetEEdata(myListOfEEdata);
+            myTester.SetEEdata(myListOfEEdata);
 
             return myListOfPages;
         }
@@ -64,13 +64,13 @@ namespace Tester
             for (int i = 0; i <= numberOfPages; i++)
             {
                 IntelHexPage tempPage = new IntelHexPage();
-                byte[] temp = new byte[4];
+                byte[] pageOffset = new byte[4];
 
-                temp[3] = (byte)(getPageOffset(i) % 256);
-                temp[2] = (byte)(getPageOffset(i) / 256);
-                byte[] temp2 = Enumerable.Repeat((byte)0xff, 64).ToArray();
-                tempPage.SetOffset(temp);
-                tempPage.SetData(temp2);
+                pageOffset[3] = (byte)(getPageOffset(i) % 256);
+                pageOffset[2] = (byte)(getPageOffset(i) / 256);
+                byte[] pageData = Enumerable.Repeat((byte)0xff, 64).ToArray();
+                tempPage.SetOffset(pageOffset);
+                tempPage.SetData(pageData);
                 myListOfPages.Add(tempPage);
             }
         }
@@ -261,7 +261,7 @@ namespace Tester
             byte[] checksumTemp = new byte[2];
             checksumTemp[1] = Convert.ToByte(intelHexFile[intelHexFileIndex + 9 + tempNumberOfBytesInTheLine * 2] + intelHexFile[intelHexFileIndex + 10 + tempNumberOfBytesInTheLine * 2], 16);
             record.SetChecksum(checksumTemp);
-            byte[] temByteOffset = new byte[tempNumberOfBytesInTheLine];
+            byte[] trimmedData = new byte[tempNumberOfBytesInTheLine];
             tempHex.SetChecksum(checksumTemp);
 
             // Records under a non-zero extended address are trimmed to their real length and kept
@@ -270,9 +270,9 @@ namespace Tester
             {
                 for (int b = 0; b < record.GetDimentsion()[0]; b++)
                 {
-                    temByteOffset[b] = record.GetData()[b];
+                    trimmedData[b] = record.GetData()[b];
                 }
-                record.SetData(temByteOffset);
+                record.SetData(trimmedData);
                 myListOfEEdata.Add(record);
             }
             Console.WriteLine();
