@@ -71,11 +71,11 @@ namespace Tester
                 DeviceTipesCounter[myListOfDevices[iCounter].getDeviceModelID()]++;
             }
 
-            for (int DeviceIndex = 0; DeviceIndex < 65536; DeviceIndex++)
+            for (int modelID = 0; modelID < 65536; modelID++)
             {
-                int modelCount = DeviceTipesCounter[DeviceIndex];
+                int modelCount = DeviceTipesCounter[modelID];
                 if (modelCount > 0)
-                    result += modelCount.ToString() + ": " + myTable.getModelDescription(DeviceIndex) + "\n\r";
+                    result += modelCount.ToString() + ": " + myTable.getModelDescription(modelID) + "\n\r";
             }
         }
     }
