@@ -95,7 +95,7 @@ namespace Tester
         /// <summary>
         /// Mask for the low byte of the packet length in the header.
         /// </summary>
-        private const byte Offset = 255;
+        private const byte LowByteMask = 255;
 
         private const int OneByte = 1;
 
@@ -299,7 +299,7 @@ namespace Tester
                 // A null Limits makes the comparison false, so min stays 0. Min has one entry, so
                 // any index above 0 is read only while Limits is null.
                 if (min < Limits?.Min[i])
-                    min = (byte)Limits.Min[i];
+                    min = Limits.Min[i];
                 _buffer[i] = min;
             }
 
@@ -391,7 +391,7 @@ namespace Tester
         protected byte[] GetProHeader(int label, int length)
         {
             // The length is split little-endian. Example: 513 gives LSB 0x01 and MSB 0x02.
-            return new[] { DmxStartCode, (byte)label, (byte)(length & Offset), (byte)(length >> Bits8) };
+            return new[] { DmxStartCode, (byte)label, (byte)(length & LowByteMask), (byte)(length >> Bits8) };
         }
 
         /// <summary>
